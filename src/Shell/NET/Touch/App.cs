@@ -42,6 +42,12 @@ namespace Shell.NET.Touch {
 		#region processing
 
 		protected override int Main() {
+			m_optReport = bool.Parse(GetOptionValue("verbose"));
+			m_engine.OptCreate = bool.Parse(GetOptionValue("create"));
+			string d = GetOptionValue("date"), t = GetOptionValue("time");
+			DateTime now = m_engine.TouchTime;
+			m_engine.TouchTime = new DateTime(ParseValue(d, 0, 4, now.Year), ParseValue(d, 4, 2, now.Month), ParseValue(d, 6, 2, now.Day),
+				ParseValue(t, 0, 2, now.Hour), ParseValue(t, 2, 2, now.Minute), ParseValue(t, 4, 2, now.Second));
 
 			// Handlers are attached before any DoTouch call, so events raised while touching are
 			// reported.
