@@ -222,10 +222,10 @@ Partial Public Class Window2
         ' The piece starts at the carousel item's top-left corner in RootLayout coordinates.
         i = tr.Transform(New Point(0, 0))
 
-        ' Only Video and Audio reach AddPiece. For any other type the container is built but never
-        ' shown. For Music, ic stays Nothing.
+        ' Pictures, videos and Audio reach AddPiece. For Music, ic stays Nothing and nothing is
+        ' shown.
         Select Case UccItem.MedType
-            Case MediaType.Video
+            Case MediaType.Video, MediaType.Image
                 AddPiece(scitem, i)
                 ic.butPlay.Visibility = Windows.Visibility.Hidden
 

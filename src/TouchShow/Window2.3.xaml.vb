@@ -60,7 +60,7 @@ Partial Public Class Window2
                     End If
                 Next
 
-            Case ModuMain.ViewTypeMode.CarouseView, ModuMain.ViewTypeMode.CenterListView, ModuMain.ViewTypeMode.ScreenSplitView, ModuMain.ViewTypeMode.SplitView
+            Case ModuMain.ViewTypeMode.CarouseView, ModuMain.ViewTypeMode.CenterListView, ModuMain.ViewTypeMode.ScreenSplitView, ModuMain.ViewTypeMode.SplitView, ModuMain.ViewTypeMode.WheelLeft, ModuMain.ViewTypeMode.WheelRight, ModuMain.ViewTypeMode.WheelBottom
                 For Each item As UcCarouseItem In UcCar.CarouseItems
                     If item.ID = cuIdx Then '播放大窗口图片/视频
                         ' This is the item's top-left corner in RootLayout coordinates.

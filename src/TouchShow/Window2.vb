@@ -387,27 +387,8 @@ Partial Public Class Window2
 
 #Region " XAML "
 
-    Friend WithEvents RootLayout As System.Windows.Controls.Grid
-    Friend WithEvents SSV As SurfaceScrollViewer
-    Friend WithEvents SpList As System.Windows.Controls.StackPanel
-    Friend WithEvents backInkCan0 As SurfaceInkCanvas
-    Friend WithEvents ElliRubish As System.Windows.Shapes.Ellipse
-    Friend WithEvents CanPos As System.Windows.Controls.Canvas
-    Friend WithEvents svCenter As SurfaceScrollViewer
-    Friend WithEvents WpCenter As System.Windows.Controls.WrapPanel
-    Friend WithEvents UcCar As UcCarouse
-    Friend WithEvents scatterView As Microsoft.Surface.Presentation.Controls.ScatterView
-    Friend WithEvents Svi1 As ScatterViewItem
-    Friend WithEvents libraryContainer1 As Microsoft.Surface.Presentation.Controls.LibraryContainer
-    Friend WithEvents RingBin As UcRingBin
-    Friend WithEvents can2 As System.Windows.Controls.Canvas
-    Friend WithEvents SPB As System.Windows.Controls.StackPanel
-    Friend WithEvents tbNum As System.Windows.Controls.TextBlock
-    Friend WithEvents imgAdShow As System.Windows.Controls.Image
     Friend WithEvents tbfree As System.Windows.Controls.TextBlock
     Friend WithEvents tbfree1 As System.Windows.Controls.TextBlock
-    Friend WithEvents ImgToolHand As System.Windows.Controls.Image
-    Friend WithEvents spTools As System.Windows.Controls.StackPanel
     Friend WithEvents sbLoad As Microsoft.Surface.Presentation.Controls.SurfaceButton
     Friend WithEvents sbHand As Microsoft.Surface.Presentation.Controls.SurfaceButton
     Friend WithEvents sbPen As Microsoft.Surface.Presentation.Controls.SurfaceButton
@@ -436,25 +417,6 @@ Partial Public Class Window2
     Friend WithEvents sbCdMode As Microsoft.Surface.Presentation.Controls.SurfaceButton
     Friend WithEvents sbListMode As Microsoft.Surface.Presentation.Controls.SurfaceButton
     Friend WithEvents spMenuType As System.Windows.Controls.StackPanel
-    Friend WithEvents spMenu As System.Windows.Controls.StackPanel
-    Friend WithEvents tbView1 As TButton
-    Friend WithEvents tbView2 As TButton
-    Friend WithEvents tbView3 As TButton
-    Friend WithEvents tbView4 As TButton
-    Friend WithEvents tbView5 As TButton
-    Friend WithEvents tbView6 As TButton
-    Friend WithEvents tbbackLink As TButton
-    Friend WithEvents tbEditLink As TButton
-    Friend WithEvents tbLoadImg As TButton
-    Friend WithEvents tbReg As TButton
-    Friend WithEvents tbClose As TButton
-    Friend WithEvents ImgViewType As System.Windows.Controls.Image
-    Friend WithEvents ucTools As UcToolbar
-    Friend WithEvents imgView As System.Windows.Controls.Image
-    Friend WithEvents imgTrash As System.Windows.Controls.Image
-    Friend WithEvents imgClear As System.Windows.Controls.Image
-    Friend WithEvents butPrev As UcPNbut
-    Friend WithEvents butNext As UcPNbut
 #End Region
 
 End Class

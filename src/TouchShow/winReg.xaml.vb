@@ -62,20 +62,8 @@ Public Class WinReg
             txtRegNo.Focus()
             Exit Sub
         End If
-        Dim str1 = "礷" & Cup & "囈嘩"
-        Dim ccStr As String
-        Try
-
-            str1 = "嘩嘩嘩礷" & Cup & "嘩囈"
-            ccStr = Get_MD5(str1.Replace("嘩", "囈").Replace("囈", "礷").Replace("礷", "") & "*_fst")
-            str1 = txtRegNo.Text.ToString.ToUpper
-        Catch ex As Exception
-            str1 = ""
-            ccStr = "1"
-
-        End Try
-
-        If str1 = ccStr Then
+        Dim str1 = txtRegNo.Text.ToString.ToUpper
+        If CodeFits(Cup, str1) Then
             RegNo = str1
             SaveSettingsA("regcode", RegNo)
             MessageBox.Show("注册成功!", "提示")
@@ -93,6 +81,26 @@ Public Class WinReg
         End If
     End Sub
 
+
+    ''' <summary>
+    ''' The registration check: whether code is the registration code of the machine code Cup.
+    ''' </summary>
+    Friend Shared Function CodeFits(ByVal Cup As String, ByVal code As String) As Boolean
+        Dim str1 = "礷" & Cup & "囈嘩"
+        Dim ccStr As String
+        Try
+
+            str1 = "嘩嘩嘩礷" & Cup & "嘩囈"
+            ccStr = Get_MD5(str1.Replace("嘩", "囈").Replace("囈", "礷").Replace("礷", "") & "*_fst")
+            str1 = code.ToUpper
+        Catch ex As Exception
+            str1 = ""
+            ccStr = "1"
+
+        End Try
+
+        Return str1 = ccStr
+    End Function
 
     Private Sub ButExit_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles ButExit.Click
 
