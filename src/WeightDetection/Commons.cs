@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using System.Windows.Forms;
 using System.Text;
 using System.Text.RegularExpressions;
-using UIClient;
 using static System.Windows.Forms.VisualStyles.VisualStyleElement;
 using RJCP.IO.Ports;
 

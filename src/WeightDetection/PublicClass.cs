@@ -1486,7 +1486,7 @@ namespace WeightDetection
                     {
                         callback?.Invoke(e.BytesReceived, e.TotalBytesToReceive);
                     };
-                    client.DownloadFile(url, filePath);
+                    client.DownloadFileTaskAsync(url, filePath).GetAwaiter().GetResult(); // 同步的 DownloadFile 不触发进度事件；须在工作线程调用
                     WriteLog("INFO", "文件下载成功: " + filePath);
                     return filePath;
                 }
@@ -1561,6 +1561,15 @@ namespace WeightDetection
         /// 打印布票（本地 .grf 模板，使用 gregn6Lib）
         /// </summary>
         private static gregn6Lib.GridppReport report;
+
+        /// <summary>
+        /// 创建报表对象，取明细记录时从 ExecSql 填充
+        /// </summary>
+        public static void InitializeReport()
+        {
+            report = new gregn6Lib.GridppReport();
+            report.FetchRecord += ReportFetchRecord;
+        }
 
         public static void PrintBill(string reportname, Dictionary<string, string> dic, int printQty = 1)
         {

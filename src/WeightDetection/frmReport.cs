@@ -100,19 +100,19 @@ namespace WeightDetection
             }
             
             btnDevStatus.Text = status;
-            // fillColor paints the normal fill and border, and selectedColor covers the hover,
+            // back paints the normal fill and border, and hover covers the hover,
             // press and selected states, so the button shows the status colours whatever the
             // pointer does.
             var colors = DeviceStatusManager.GetButtonColors(status);
-            btnDevStatus.FillColor = colors.fillColor;
-            btnDevStatus.FillColor2 = colors.fillColor;
-            btnDevStatus.FillSelectedColor = colors.selectedColor;
-            btnDevStatus.RectColor = colors.fillColor;
-            btnDevStatus.FillHoverColor = colors.selectedColor;
-            btnDevStatus.FillPressColor = colors.selectedColor;
-            btnDevStatus.RectHoverColor = colors.selectedColor;
-            btnDevStatus.RectPressColor = colors.selectedColor;
-            btnDevStatus.RectSelectedColor = colors.selectedColor;
+            btnDevStatus.FillColor = colors.back;
+            btnDevStatus.FillColor2 = colors.back;
+            btnDevStatus.FillSelectedColor = colors.hover;
+            btnDevStatus.RectColor = colors.back;
+            btnDevStatus.FillHoverColor = colors.hover;
+            btnDevStatus.FillPressColor = colors.hover;
+            btnDevStatus.RectHoverColor = colors.hover;
+            btnDevStatus.RectPressColor = colors.hover;
+            btnDevStatus.RectSelectedColor = colors.hover;
             
             // 强制刷新确保颜色立即显示
             btnDevStatus.Refresh();
@@ -177,7 +177,8 @@ namespace WeightDetection
                 if (selectedRowData != null)
                 {
                     // 构造一个DataGridViewRowDoubleClickEventArgs对象
-                    DataGridViewRowDoubleClickEventArgs e1 = new DataGridViewRowDoubleClickEventArgs(null, 0, 0);
+                    DataGridViewRow row = fDataGridView1.uiDataGridView1.CurrentRow;
+                    DataGridViewRowDoubleClickEventArgs e1 = new DataGridViewRowDoubleClickEventArgs(row, row.Index, 0);
                     // 调用OnRowDoubleClick方法
                     OnRowDoubleClick(sender, e1);
                 }
@@ -204,7 +205,8 @@ namespace WeightDetection
                 if (selectedRowData != null)
                 {
                     // 构造一个DataGridViewRowDoubleClickEventArgs对象
-                    DataGridViewRowDoubleClickEventArgs e1 = new DataGridViewRowDoubleClickEventArgs(null, 0, 0);
+                    DataGridViewRow row = fDataGridView1.uiDataGridView1.CurrentRow;
+                    DataGridViewRowDoubleClickEventArgs e1 = new DataGridViewRowDoubleClickEventArgs(row, row.Index, 0);
                     // 调用OnRowDoubleClick方法
                     OnRowDoubleClick(sender, e1);
                 }
