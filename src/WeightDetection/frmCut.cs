@@ -10,7 +10,7 @@ using System.Diagnostics;
 using Label = System.Windows.Forms.Label;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using static PublicClass;
+using static WeightDetection.PublicClass;
 
 
 namespace WeightDetection
@@ -164,9 +164,8 @@ namespace WeightDetection
                     return;
                 }
 
-                // 创建并显示切割窗体，传递工单号
-                frmCutWin frmMain = new frmCutWin(this.mUserName, this.mUserCode);
-                frmMain.SetJobId(jobId, cutCode);
+                // 创建并显示切割窗体（frmCheck 为检验窗体），传递工单号
+                Form frmMain = CreateJobForm(this.mUserName, this.mUserCode, jobId, cutCode);
 
                 // 显示窗体
                 frmMain.ShowDialog();
@@ -177,6 +176,13 @@ namespace WeightDetection
             {
                 FormEx.ShowErrorDialog2(this, $"打开切割窗体失败: {ex.Message}", false);
             }
+        }
+
+        protected virtual Form CreateJobForm(string userName, string userCode, string jobId, string cutCode)
+        {
+            frmCutWin frm = new frmCutWin(userName, userCode);
+            frm.SetJobId(jobId, cutCode);
+            return frm;
         }
 
         /// <summary>

@@ -173,51 +173,7 @@ namespace WeightDetection
         /// </summary>
         private void UpdatePartsListUI(List<PublicClass.BillDetailItem> detailData)
         {
-            // 清空现有卡片
-            flpPartList.Clear();
-            int i = 0;
-
-            PartsCard firstCard = null;
-            // 添加零件卡片
-            foreach (PublicClass.BillDetailItem item in detailData)
-            {
-                PartsCard.PartsCardData pcd= new PartsCard.PartsCardData();
-              
-                pcd.PartCode = item.itemcode;
-                pcd.PartName = item.itemname;
-                pcd.Spec = item.itemspec;
-                pcd.Qty = Convert.ToInt32(item.viewcount);
-                pcd.PartWeight = Convert.ToDouble(
-                                                    Sunny.UI.StringEx.IsNullOrEmpty(item.item2)
-                                                    ? "0"
-                                                    : item.item2
-                                                );
-
-                pcd.BoxWeight = Convert.ToDouble(
-                                                        Sunny.UI.StringEx.IsNullOrEmpty(item.itemothername)
-                                                        ? "0"
-                                                        : item.itemothername
-                                                    );
-                pcd.itemId = item.itemid;
-                pcd.billdetailid = item.billdetailid;
-                pcd.Tolerance = Convert.ToDouble(Sunny.UI.StringEx.IsNullOrWhiteSpace(item.item3) ? "0" : item.item3);
-                pcd.BoxNetWeight = Convert.ToDouble(
-                                                Sunny.UI.StringEx.IsNullOrEmpty(item.item1)
-                                                ? "0"
-                                                : item.item1
-                                            );
-                PartsCard card = new PartsCard(pcd);
-
-
-                card.Click += PartsCard_Click;
-                card.Name = "card" + i.ToString();
-                flpPartList.Add(card);
-                if (i == 0)
-                {
-                    firstCard = card;
-                }
-                i += 1;
-            }
+            PartsCard firstCard = PartsCard.AddCards(flpPartList, detailData, PartsCard_Click);
             if (firstCard != null)
             {
                 PartsCard_Click(firstCard, EventArgs.Empty);

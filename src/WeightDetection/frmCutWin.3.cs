@@ -92,21 +92,7 @@ namespace WeightDetection
 
         private void btnPrint_Click(object sender, EventArgs e)
         {
-            if (dgvPrintedList.Rows.Count == 0)
-            {
-                Sunny.UI.FormEx.ShowErrorDialog2(this, "没有可打印的数据！");
-                return;
-            }
-            if (dgvPrintedList.SelectedRows.Count == 0)
-            {
-                dgvPrintedList.Rows[0].Selected = true;
-            }
-            int SelectRowIndex = dgvPrintedList.SelectedRows[0].Index;
-
-            var findData = new System.Collections.Generic.Dictionary<string, string>();
-
-            findData.Add("单据ID", dgvPrintedList.Rows[SelectRowIndex].Cells[0].Value.ToString());
-            PublicClass.PrintBill(PublicClass.dataEntity.PrintTemplateName, findData, PublicClass.dataEntity.ItemPrintQty);
+            frmMain.PrintSelectedRow(this, dgvPrintedList);
         }
 
         private void btSettings_Click(object sender, EventArgs e)
