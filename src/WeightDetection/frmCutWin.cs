@@ -445,68 +445,23 @@ namespace WeightDetection
 
         private Task ParseAndFillFabricAddressAsync(string axis)
         {
-            var fabricBarcode = PublicClass.ReadIni("卡盘", axis, "");
+            var context = new FabricParseContext { form = this, axis = axis, fabricBarcode = PublicClass.ReadIni("卡盘", axis, "") };
             try
             {
-
                 // 调用解析接口
-                var parseResult = PublicClass.ParseGardaLiaCheck(fabricBarcode);
-                if (parseResult.code == "0" && parseResult.data != null)
+                var result = new FabricParseResultContext { context = context, parseResult = PublicClass.ParseGardaLiaCheck(context.fabricBarcode) };
+                if (result.parseResult.code == "0" && result.parseResult.data != null)
                 {
-                    SafeInvoke(() => {
-                        bool isLengthError = false;
-                        bool isWidthError = false;
-
-                        foreach (var item in parseResult.data)
-                        {
-                            var card = new PartsCard();
-                            card.Click += PartsCard_Click;
-                            card.Width = 150;
-                            card.Height = 100;
-                            card.BackColor = Color.WhiteSmoke;
-                            card.Data = item;
-                            flpPartList.Controls.Add(card);
-
-                            // 判断长度误差 - 如果小于1(注意是 1 米，不是 1 厘米了)米则为长度误差。
-                            if (item.rootLen < 1)
-                            {
-                                isLengthError = true;
-                            }
-                            // 判断布面宽度误差
-                            if (item.diffWidth < 0.02 && item.diffWidth > -0.02)
-                            {
-                                isWidthError = true;
-                            }
-
-                            //把当前面料数自动填入到目测量
-
-                            txtViewCount.Text = parseResult.data.Count().ToString();
-                        }
-
-                        string errorMessage = "";
-                        if (isLengthError)
-                            errorMessage += "存在长度不足1米的面料(长度误差) ";
-                        if (isWidthError)
-                            errorMessage += "存在宽度差异在0.02米以内的面料(布面宽度误差)";
-
-                        if (!string.IsNullOrEmpty(errorMessage))
-                        {
-                            FormEx.ShowWarningDialog2(this, errorMessage.Trim() + "。请重新切割部分面料。", false, 0);
-                        }
-                        else
-                        {
-                            FormEx.ShowSuccessTip(this, "面料回勾数据解析成功", 1000, true);
-                        }
-                    });
+                    SafeInvoke(result.ApplyResult);
                 }
                 else
                 {
-                    SafeInvoke(() => FormEx.ShowErrorDialog2(this, "解析失败: " + parseResult.message, false, 0));
+                    SafeInvoke(result.ShowParseFailure);
                 }
             }
             catch (Exception)
             {
-                SafeInvoke(() => FormEx.ShowErrorDialog2(this, "接收PLC数据失败", false, 0));
+                SafeInvoke(context.ShowParseError);
             }
             
             return Task.CompletedTask;
@@ -608,17 +563,8 @@ namespace WeightDetection
         private void PartsCard_Click(object sender, EventArgs e)
         {
             PartsCard clickCard = (PartsCard)sender;
-            // 如果之前有选中的卡片，且不是当前卡片，则重置它的大小
-            if (lastClickCard != null && lastClickCard != clickCard)
-            {
-                lastClickCard.ResetImageSize();
-            }
-
             clearForm();
-            // 更新选中状态
-            if (lastClickCard != null) lastClickCard.RectColor = Color.WhiteSmoke;
-            clickCard.RectColor = Color.DodgerBlue;
-            lastClickCard = clickCard;
+            lastClickCard = PartsCard.MarkSelected(lastClickCard, clickCard);
             // 更新尺寸标签
             lblSpec.Text = clickCard.Data.Spec;
         }

@@ -1,0 +1,72 @@
+// Stand-in for the Siemens S7 communication library (not served by any registry; the PLC is a
+// device). Only the connection the program uses: open, close, is-connected, read an address.
+// It opens no socket and contacts no network address: the IP address only names the PLC. The
+// PLC's memory is a small text file that a run edits while the program runs: plc.txt beside
+// the exe, or the file named by the environment variable S7_PLC_FILE. One "address = value" a
+// line (a line starting with '#' is a comment); an address with DBX is a bit (0/1), DBW/DBD a
+// number, anything else a string. Open creates a missing file; an address read that the file
+// lacks is added to it empty, so the file lists what the program reads.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+
+namespace S7.Net
+{
+    public class PlcException : Exception
+    {
+        public PlcException(string message) : base(message) { }
+    }
+
+    public class Plc : IDisposable
+    {
+        public string IP { get; }
+        public bool IsConnected { get; private set; }
+        public static string MemoryFile =>
+            Environment.GetEnvironmentVariable("S7_PLC_FILE") is string f && f.Length > 0
+                ? f : Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plc.txt");
+
+        public Plc(string ip)
+        {
+            if (string.IsNullOrWhiteSpace(ip)) throw new ArgumentException("PLC address missing", nameof(ip));
+            IP = ip.Trim();
+        }
+
+        public void Open()
+        {
+            if (!File.Exists(MemoryFile))
+                File.WriteAllText(MemoryFile, "# PLC memory of " + IP + " (S7 stand-in): address = value\n");
+            IsConnected = true;
+        }
+
+        public void Close() => IsConnected = false;
+
+        public void Dispose() => Close();
+
+        /// <summary>Reads one address: bool for a bit (DBX), int for DBW/DBD, else the string.</summary>
+        public object Read(string address)
+        {
+            if (!IsConnected) throw new PlcException("PLC " + IP + " not connected");
+            var memory = Memory();
+            if (!memory.TryGetValue(address, out string text))
+            {
+                File.AppendAllText(MemoryFile, address + " = \n");
+                text = "";
+            }
+            if (address.Contains(".DBX")) return text == "1" || text.Equals("true", StringComparison.OrdinalIgnoreCase);
+            if (address.Contains(".DBW") || address.Contains(".DBD")) return int.TryParse(text, out int n) ? n : 0;
+            return text;
+        }
+
+        private Dictionary<string, string> Memory()
+        {
+            if (!File.Exists(MemoryFile)) { IsConnected = false; throw new PlcException("PLC " + IP + " not reachable"); }
+            return File.ReadAllLines(MemoryFile)
+                .Where(l => !l.TrimStart().StartsWith("#"))
+                .Select(l => l.Split(new[] { '=' }, 2))
+                .Where(p => p.Length == 2)
+                .GroupBy(p => p[0].Trim())
+                .ToDictionary(g => g.Key, g => g.First()[1].Trim());
+        }
+    }
+}
