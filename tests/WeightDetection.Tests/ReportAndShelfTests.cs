@@ -1,0 +1,150 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+
+namespace WeightDetection.Tests
+{
+    public class ReportAndShelfTests
+    {
+        private static frmReport OpenReport()
+        {
+            MesServer.Start();
+            var frm = new frmReport("2002");
+            frm.Show();
+            return frm;
+        }
+
+        private static int RowOf(FDataGridView grid, string idPrefix) =>
+            Enumerable.Range(0, grid.uiDataGridView1.Rows.Count).First(i => grid.GetRowData(i)["id"].ToString().StartsWith(idPrefix));
+
+        [Fact]
+        public void ReportLoadsColumnsAndRowsAndSearchNarrows()
+        {
+            using (var frm = OpenReport())
+            {
+                var grid = Ui.Get<FDataGridView>(frm, "fDataGridView1");
+                Assert.Contains(grid.uiDataGridView1.Columns.Cast<DataGridViewColumn>(), c => c.HeaderText == "工单号");
+                Assert.Equal(4, grid.uiDataGridView1.Rows.Count);
+                Ui.Get<Dictionary<string, Control>>(grid, "_queryControls")["com_1"].Text = "WO-C";
+                Ui.Get<Button>(grid, "butSearch").PerformClick();
+                Assert.Equal(new[] { "WO-C001", "WO-C002" }, grid.GetAllRowsData().Select(r => r["billcode"].ToString()));
+            }
+        }
+
+        [Fact]
+        public void RowOpensCuttingOrInspectionDialog()
+        {
+            using (var frm = OpenReport())
+            {
+                var grid = Ui.Get<FDataGridView>(frm, "fDataGridView1");
+                var cut = Ui.Modal(() => Ui.Call(grid, "UiDataGridView1_CellDoubleClick", grid.uiDataGridView1, new DataGridViewCellEventArgs(0, RowOf(grid, "cut"))));
+                Assert.IsType<frmCutWin>(cut);
+                // the button opens the selected row, not the first one
+                grid.uiDataGridView1.CurrentCell = grid.uiDataGridView1.Rows[RowOf(grid, "check")].Cells[0];
+                var check = Ui.Modal(() => Ui.Call(frm, "btnCheck_Click", frm, EventArgs.Empty));
+                Assert.IsType<frmMain>(check);
+            }
+        }
+
+        private static frmBindShelf OpenShelf(string mode)
+        {
+            MesServer.Start();
+            var frm = new frmBindShelf(mode);
+            frm.Show();
+            return frm;
+        }
+
+        private static void Enter(frmBindShelf frm, string box, string text)
+        {
+            Ui.Get<TextBox>(frm, box).Text = text;
+            Ui.Call(frm, box + "_KeyDown", frm, new KeyEventArgs(Keys.Return));
+        }
+
+        [Fact]
+        public void BindRefusesEmptyShelfThenBindsAndCompletes()
+        {
+            using (var frm = OpenShelf("bangdin"))
+            {
+                var line = Ui.Get<ComboBox>(frm, "cboProductLine");
+                Assert.True(Ui.WaitFor(() => line.SelectedItem?.ToString() == "产线1"));
+                Ui.Get<TextBox>(frm, "txtShelfNo").Clear();
+                Enter(frm, "txtBoxBarcode", "BOX-001");
+                Ui.Messages.Clear();
+                Ui.Call(frm, "btnCompleteBind_Click", frm, EventArgs.Empty);
+                Assert.Contains("请输入料架号", Ui.Messages);
+
+                Ui.Get<TextBox>(frm, "txtShelfNo").Text = "SH-01";
+                Enter(frm, "txtBoxBarcode", "BOX-002");
+                Ui.Call(frm, "btnCompleteBind_Click", frm, EventArgs.Empty);
+                var list = Ui.Get<DataGridView>(frm, "dgvBindList");
+                Assert.True(Ui.WaitFor(() => list.Rows.Cast<DataGridViewRow>().Any(r => (string)r.Cells[1].Value == "SH-01")));
+                Assert.Contains("绑定成功！料架: SH-01，共 2 盒", Ui.Messages);
+
+                int row = list.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[1].Value == "SH-01").Index;
+                Ui.Modal(() => Ui.Call(frm, "dgvBindList_CellContentClick", list, new DataGridViewCellEventArgs(0, row)), DialogResult.Yes);
+                Assert.True(Ui.WaitFor(() => Ui.Messages.Contains("已完成绑定")));
+                Assert.DoesNotContain(list.Rows.Cast<DataGridViewRow>(), r => (string)r.Cells[1].Value == "SH-01");
+            }
+        }
+
+        [Fact]
+        public void ReturnRefusesMissingQuantityThenReturns()
+        {
+            using (var frm = OpenShelf("tuiliao"))
+            {
+                Assert.True(Ui.WaitFor(() => Ui.Get<ComboBox>(frm, "cboReturnProductLine").SelectedItem != null));
+                Ui.Get<TextBox>(frm, "txtReturnShelfNo").Text = "SH-02";
+                Ui.Messages.Clear();
+                Enter(frm, "txtReturnBoxBarcode", "BOX-101");
+                Assert.Contains("请先输入退回数量，再扫描", Ui.Messages);
+
+                Ui.Get<TextBox>(frm, "txtReturnQty").Text = "2.5";
+                Enter(frm, "txtReturnBoxBarcode", "BOX-101");
+                Ui.Call(frm, "btnCompleteReturn_Click", frm, EventArgs.Empty);
+                var list = Ui.Get<DataGridView>(frm, "dgvBindList2");
+                Assert.True(Ui.WaitFor(() => list.Rows.Cast<DataGridViewRow>().Any(r => (string)r.Cells[1].Value == "SH-02")));
+                Assert.Contains("退回成功！料架: SH-02，共 1 盒", Ui.Messages);
+            }
+        }
+
+        [Fact]
+        public void BackflushPostsScanUnderTaskNumber()
+        {
+            using (var frm = OpenShelf("task"))
+            {
+                var taskNo = Ui.Get<TextBox>(frm, "txtTaskNo");
+                Assert.True(Ui.WaitFor(() => taskNo.Text.StartsWith("TK" + DateTime.Now.ToString("yyMMdd"))));
+                string first = taskNo.Text;
+                Enter(frm, "txtScanBarcode", "MAT-900");
+                Assert.True(Ui.WaitFor(() => Ui.Messages.Contains("回冲成功！任务号: " + first + "，物料: MAT-900")));
+                var tasks = Ui.Get<DataGridView>(frm, "dgvTaskList");
+                Assert.True(Ui.WaitFor(() => tasks.Rows.Cast<DataGridViewRow>().Any(r => (string)r.Cells[1].Value == first && (string)r.Cells[3].Value == "MAT-900")));
+                Assert.True(Ui.WaitFor(() => taskNo.Text != first));
+            }
+        }
+
+        [Fact]
+        public void FzGridPagesTheBillList()
+        {
+            MesServer.Start();
+            PublicClass.getDataEntity();
+            using (var frm = new frmCut("管理员", "admin"))
+            {
+                frm.Show();
+                var grid = Ui.Get<fzGrid>(frm, "gridBill");
+                Ui.Get<Sunny.UI.UISwitch>(frm, "uiReview").Active = true;
+                Ui.Get<Button>(frm, "btnSearch").PerformClick();
+                var bills = Ui.Get<List<PublicClass.BillData>>(frm, "_billList");
+                Assert.True(bills.Count > 1);
+                Assert.Equal(bills.Count, grid.TotalRecords);
+                grid.PageSize = bills.Count - 1;
+                Assert.Equal((1, 2), (grid.CurrentPage, grid.TotalPages));
+                Ui.Get<Button>(grid, "btnNext").PerformClick();
+                Assert.Equal(2, grid.CurrentPage);
+                Assert.Equal(bills.Last().billcode, grid.GetCellValue(0, "billcode"));
+            }
+        }
+    }
+}
