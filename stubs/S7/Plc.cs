@@ -61,7 +61,11 @@ namespace S7.Net
         private Dictionary<string, string> Memory()
         {
             if (!File.Exists(MemoryFile)) { IsConnected = false; throw new PlcException("PLC " + IP + " not reachable"); }
-            return File.ReadAllLines(MemoryFile)
+            var lines = new List<string>();
+            // shared, so that a run may rewrite the file while the program reads it
+            using (var reader = new StreamReader(new FileStream(MemoryFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite | FileShare.Delete)))
+                for (string line; (line = reader.ReadLine()) != null;) lines.Add(line);
+            return lines
                 .Where(l => !l.TrimStart().StartsWith("#"))
                 .Select(l => l.Split(new[] { '=' }, 2))
                 .Where(p => p.Length == 2)
