@@ -12,7 +12,7 @@ namespace WeightDetection
         static void Main(string[] args)
         {
             bool createNew = true;
-            mutex = new System.Threading.Mutex(false, "Global\\WeightDetection");
+            mutex = new System.Threading.Mutex(true, "Global\\WeightDetection");
             try
             {
                 createNew = true;
