@@ -34,8 +34,7 @@ namespace S7.Net
 
         public void Open()
         {
-            if (!File.Exists(MemoryFile))
-                File.WriteAllText(MemoryFile, "# PLC memory of " + IP + " (S7 stand-in): address = value\n");
+            Write(FileMode.CreateNew, "# PLC memory of " + IP + " (S7 stand-in): address = value\n");
             IsConnected = true;
         }
 
@@ -50,12 +49,23 @@ namespace S7.Net
             var memory = Memory();
             if (!memory.TryGetValue(address, out string text))
             {
-                File.AppendAllText(MemoryFile, address + " = \n");
+                Write(FileMode.Append, address + " = \n");
                 text = "";
             }
             if (address.Contains(".DBX")) return text == "1" || text.Equals("true", StringComparison.OrdinalIgnoreCase);
             if (address.Contains(".DBW") || address.Contains(".DBD")) return int.TryParse(text, out int n) ? n : 0;
             return text;
+        }
+
+        // shared like the reads, so that a run rewriting the file meanwhile never collides with these writes
+        private void Write(FileMode mode, string text)
+        {
+            try
+            {
+                using (var writer = new StreamWriter(new FileStream(MemoryFile, mode, FileAccess.Write, FileShare.ReadWrite | FileShare.Delete)))
+                    writer.Write(text);
+            }
+            catch (IOException) when (mode == FileMode.CreateNew && File.Exists(MemoryFile)) { }   // the file is there already
         }
 
         private Dictionary<string, string> Memory()

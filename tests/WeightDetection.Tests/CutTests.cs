@@ -13,6 +13,13 @@ namespace WeightDetection.Tests
     {
         private static readonly string Plc = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "plc.txt");
 
+        // written shared, as the PLC stand-in reads and writes the file, so that the program's PLC reads never collide with it
+        private static void SetPlc(string memory)
+        {
+            using (var writer = new StreamWriter(new FileStream(Plc, FileMode.Create, FileAccess.Write, FileShare.ReadWrite | FileShare.Delete)))
+                writer.Write(memory);
+        }
+
         private static frmCutWin Open(string billcode, string cutCode)
         {
             MesServer.Start();
@@ -135,12 +142,12 @@ namespace WeightDetection.Tests
         [Fact]
         public void ChuckClosedReadsTheBarcodeFromThePlcAndSavesTheFabric()
         {
-            File.WriteAllText(Plc, "DB1.DBX0.0 = 1\nDB1.DBX0.1 = 0\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0002\n");
+            SetPlc("DB1.DBX0.0 = 1\nDB1.DBX0.1 = 0\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0002\n");
             var win = Open("WO-C001", "P1001");
             try
             {
                 Assert.True(Ui.WaitFor(() => Ui.Get<UISwitch>(win, "swAxis1").Active));
-                File.WriteAllText(Plc, "DB1.DBX0.0 = 0\nDB1.DBX0.1 = 0\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0002\n");
+                SetPlc("DB1.DBX0.0 = 0\nDB1.DBX0.1 = 0\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0002\n");
                 // the dialog waits 20 s after the chuck closes before it reads the barcode
                 Assert.True(Ui.WaitFor(() => Row(win, "FAB-0002") != null, 40000));
                 Assert.Equal("FAB-0002", PublicClass.ReadIni("卡盘", "轴1"));
