@@ -97,6 +97,8 @@ Public Class UcRingBin
             ' 最下侧，向上滑，加入收藏，从视图移除
             mLstImg.Remove(inkc)
             Can0.Children.Remove(inkc)
+            ' It is no longer in the ring: on the table it is clicked like any other piece, and AddInkc attaches this again.
+            RemoveHandler inkc.MouseLeftButtonDown, AddressOf img_MouseLeftButtonDown
             RaiseEvent ItemClicked(inkc, e.GetPosition(Can0))
         Else
             ' 中间的图片，向前移动
