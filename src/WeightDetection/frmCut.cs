@@ -116,8 +116,8 @@ namespace WeightDetection
         {
             try
             {
-                // 关闭窗体时退出程序
-                Application.Exit();
+                // 关闭窗体时退出程序（Application.Exit 关闭窗体时不再重复退出）
+                if (e.CloseReason != CloseReason.ApplicationExitCall) Application.Exit();
             }
             catch (Exception ex)
             {

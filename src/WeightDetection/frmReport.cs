@@ -319,7 +319,8 @@ namespace WeightDetection
                 fDataGridView1.Dispose();
                 fDataGridView1 = null;
             }
-            System.Windows.Forms.Application.Exit();
+            // Application.Exit closes this form again; exiting a second time recurses without end under Mono
+            if (e.CloseReason != CloseReason.ApplicationExitCall) System.Windows.Forms.Application.Exit();
         }
         protected override void Dispose(bool disposing)
         {
