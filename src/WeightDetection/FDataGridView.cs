@@ -943,7 +943,8 @@ namespace WeightDetection
                 {
                     if (rowIndex < dt.Rows.Count)
                     {
-                        DataRow row = dt.Rows[rowIndex];
+                        // 排序后表格行与DataTable行顺序不同，按表格行绑定的数据取
+                        DataRow row = ((DataRowView)uiDataGridView1.Rows[rowIndex].DataBoundItem).Row;
                         foreach (DataColumn column in dt.Columns)
                         {
                             object value = row[column.ColumnName];

@@ -48,6 +48,20 @@ namespace WeightDetection.Tests
             }
         }
 
+        [Fact]
+        public void SortedGridOpensTheSelectedRow()
+        {
+            using (var frm = OpenReport())
+            {
+                var view = Ui.Get<FDataGridView>(frm, "fDataGridView1").uiDataGridView1;
+                view.Sort(view.Columns.Cast<DataGridViewColumn>().First(c => c.HeaderText == "工单号"), System.ComponentModel.ListSortDirection.Descending);
+                var row = view.Rows.Cast<DataGridViewRow>().First(r => r.Cells.Cast<DataGridViewCell>().Any(c => "WO-Q001".Equals(c.Value)));
+                view.CurrentCell = row.Cells[0];
+                var check = Ui.Modal(() => Ui.Call(frm, "btnCheck_Click", frm, EventArgs.Empty));
+                Assert.Equal("WO-Q001", Ui.Get<Control>(check, "txtJobId").Text);
+            }
+        }
+
         private static frmBindShelf OpenShelf(string mode)
         {
             MesServer.Start();
