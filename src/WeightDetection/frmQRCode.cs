@@ -42,12 +42,6 @@ namespace WeightDetection
         {
             try
             {
-                // 没有安装打印机时显示打印预览（打印预览对话框本身也需要打印机，这里直接画出标签页面）
-                if (PrinterSettings.InstalledPrinters.Count == 0)
-                {
-                    ShowPreview();
-                    return;
-                }
                 using (var document = new PrintDocument())
                 {
                     document.DocumentName = "切割程序号 " + cutNo;
@@ -59,23 +53,6 @@ namespace WeightDetection
             {
                 PublicClass.WriteLog("ERROR", "打印二维码失败: " + ex.Message);
                 this.ShowErrorDialog2("打印二维码失败：" + ex.Message);
-            }
-        }
-
-        private void ShowPreview()
-        {
-            using (var page = new Bitmap(300, 300))
-            using (var preview = new Form { Text = "打印预览 - 未安装打印机", ClientSize = page.Size, StartPosition = FormStartPosition.CenterParent })
-            {
-                using (var g = Graphics.FromImage(page))
-                {
-                    g.Clear(Color.White);
-                    DrawLabel(g, new Point(40, 20));
-                }
-                var picture = new PictureBox { Dock = DockStyle.Fill, Image = page };
-                picture.Click += (s, e) => preview.Close();   // 点击关闭预览
-                preview.Controls.Add(picture);
-                preview.ShowDialog(this);
             }
         }
 
