@@ -108,6 +108,10 @@ namespace WeightDetection.Tests
             Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
             UIMessageForm.MessageShown += (kind, text) => { lock (Messages) Messages.Add(text); };
             UIMessageForm.AutoAnswer = true;
+            // Under Mono a blocking WebClient call waits for thread pool work of its own, and the forms make several
+            // such calls at once from Task.Run; a pool that starts with one thread a core stalls them for seconds.
+            ThreadPool.GetMinThreads(out int workers, out int ports);
+            ThreadPool.SetMinThreads(Math.Max(workers, 32), ports);
         }
 
         /// <summary>
