@@ -3,8 +3,8 @@
 -- Users (login / password): admin / admin123, op01 / 1111, qc01 / 2222
 -- Cutting bills: WO-C001 (program P1001), WO-C002 (P1002); inspection bills: WO-Q001 (K2001), WO-Q002 (K2002)
 -- Fabric barcodes (parseGardaLiaCheck): FAB-0001 .. FAB-0004; asset code CUT-01 (status 空闲);
--- persons 班组长, 机修; product lines 产线1..产线3; print template 检验标签.grf; version check3 = 1.0.6
--- (update file check/检验终端3_update_2.0.exe); report 2002; counter TK.
+-- persons 班组长, 机修; product lines 产线1..产线3; print templates 检验标签.grf, 切割标签.grf (品名ID 9001); version check3 = 1.0.6
+-- (update check/检验终端3_update_<version>.exe: the stubs/Updater stand-in); report 2002; counter TK.
 
 create table users(userid integer primary key, login text unique, password text, username text, usercode text,
   workid integer not null default 0, shortnumber text, department text, lastuuid text, lastlogin text);
@@ -74,7 +74,8 @@ create table templates(id integer primary key, filename text, filetype text, fki
   createdate text default (datetime('now', 'localtime')), workid text);
 insert into templates(id, filename, filetype, fkid, remark, createuser) values
   (1, '检验标签.grf', 'company', '', '公司默认标签', 'admin'),
-  (2, '检验标签.grf', 'item', '1001', '前片标签', 'admin');
+  (2, '检验标签.grf', 'item', '1001', '前片标签', 'admin'),
+  (3, '切割标签.grf', 'item', '9001', '裁床面料标签', 'admin');
 
 create table companys(id integer primary key, companyname text, companytype text);
 insert into companys(companyname, companytype) values ('产线1', '3'), ('产线2', '3'), ('产线3', '3'), ('嘉达利亚', '1');

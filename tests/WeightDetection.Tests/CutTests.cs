@@ -104,6 +104,35 @@ namespace WeightDetection.Tests
         }
 
         [Fact]
+        public void PrintWritesTheSelectedFabricsCuttingLabel()
+        {
+            var win = Open("WO-C001", "P1001");
+            string template = PublicClass.dataEntity.PrintTemplateName, output = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "print-output.txt");
+            try
+            {
+                // a cutting station chooses the cutting label under 品名ID 9001
+                using (var choose = new frmPrintTemplate())
+                {
+                    Ui.Get<UITextBox>(choose, "txtItemId").Text = "9001";
+                    Ui.Call(choose, "btnDownload_Click", null, EventArgs.Empty);
+                }
+                Scan(win, "FAB-0004");
+                Assert.True(Ui.WaitFor(() => Row(win, "FAB-0004") != null));
+                Ui.Get<UIDataGridView>(win, "dgvPrintedList").ClearSelection();
+                Row(win, "FAB-0004").Selected = true;
+                File.Delete(output);
+                Ui.Call(win, "btnPrint_Click", null, EventArgs.Empty);
+                Assert.Contains("面料条码=FAB-0004; 工单号=WO-C001; 零件号=PT-A1;", File.ReadAllText(output));
+            }
+            finally
+            {
+                win.Close();
+                PublicClass.dataEntity.PrintTemplateName = template;
+                PublicClass.updateDataTxt();
+            }
+        }
+
+        [Fact]
         public void StartNeedsFabricsAndFinishNeedsTheCuttersCsv()
         {
             PublicClass.WriteIni("卡盘", "轴1", "");
