@@ -216,10 +216,12 @@ On("/mes/completeTask", a => Run("update tasks set status = 1, donetime = @p1 wh
 On("/mes/deleteTask", a => Run("delete from tasks where id = @p0", a("id")) > 0 ? Ok(null, "已删除") : Err("任务不存在"));
 
 // ---- update files and the web login page ----
+// the update of the version that versions offers: the update program stand-in (stubs/Updater)
 app.MapGet("/check/{file}", (string file) =>
 {
-    string path = Path.Combine(home, "check", Path.GetFileName(file));
-    return File.Exists(path) ? Results.File(path, "application/octet-stream") : Results.NotFound();
+    string? version;
+    lock (db) version = Scalar("select version from versions where apptype = 'check3'") as string;
+    return file == $"检验终端3_update_{version}.exe" ? Results.File(Path.Combine(home, "Updater.exe"), "application/octet-stream") : Results.NotFound();
 });
 app.MapGet("/home/login", () => Results.Content("<!DOCTYPE html><html><head><meta charset=\"utf-8\"><title>MES</title></head><body>MES 服务器替身：设备维保 / 追溯记录的网页不在此替身中。</body></html>", "text/html; charset=utf-8"));
 

@@ -67,7 +67,7 @@ namespace WeightDetection.Tests
             string path = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".exe");
             using (var frm = new FrmUpdateProgress())
             {
-                frm.SetDownloadInfo(url + "检验终端3_update_2.0.exe", path, "2.0");
+                frm.SetDownloadInfo(url + "检验终端3_update_1.0.6.exe", path, "1.0.6");   // the seed offers version 1.0.6
                 frm.ShowDialog();
                 Assert.True(frm.DownloadSuccess);
                 Assert.True(new FileInfo(path).Length > 0);
