@@ -220,7 +220,7 @@ On("/mes/deleteTask", a => Run("delete from tasks where id = @p0", a("id")) > 0 
 app.MapGet("/check/{file}", (string file) =>
 {
     string? version;
-    lock (db) version = Scalar("select version from versions where apptype = 'check3'") as string;
+    lock (db) version = Scalar("select version from versions where apptype = @p0", "check3") as string;
     return file == $"检验终端3_update_{version}.exe" ? Results.File(Path.Combine(home, "Updater.exe"), "application/octet-stream") : Results.NotFound();
 });
 app.MapGet("/home/login", () => Results.Content("<!DOCTYPE html><html><head><meta charset=\"utf-8\"><title>MES</title></head><body>MES 服务器替身：设备维保 / 追溯记录的网页不在此替身中。</body></html>", "text/html; charset=utf-8"));
