@@ -395,8 +395,8 @@ Partial Public Class Window2
     Private Sub svi_SizeChanged(
         ByVal sender As System.Object,
         ByVal e As System.Windows.SizeChangedEventArgs)
-        ' Items can neither move nor rotate, so a size change only comes from a pinch, and it
-        ' cancels the swipe at touch leave.
+        ' Items can neither move nor rotate, so a size change during a touch only comes from a
+        ' pinch, and it cancels the swipe at touch leave.
         bolChanged = True
 
     End Sub
@@ -406,6 +406,8 @@ Partial Public Class Window2
     Private Sub Svi_TouchDown(ByVal sender As Object, ByVal e As System.Windows.Input.TouchEventArgs)
         tp0 = e.GetTouchPoint(RootLayout)
         bolDown = True
+        ' The initial layout also changes the size; only changes from now on count.
+        bolChanged = False
     End Sub
     Private Sub Svi_TouchLeave(ByVal sender As Object, ByVal e As System.Windows.Input.TouchEventArgs)
         '拖动并脱离屏幕
@@ -454,7 +456,7 @@ Partial Public Class Window2
                     AnimalObjDB(SPB, "(Canvas.Left)", tw, tw + WW, 0.25, False, False)
                     tbNum.Text = (sv.Tag - 1) & "/" & SPB.Children.Count
                     cuIdx = sv.Tag - 1
-                    Dim sl As ScatterView = SPB.Children.Item(sv.Tag - 1)
+                    Dim sl As ScatterView = SPB.Children.Item(sv.Tag - 2)
                     Dim sv1 As ScatterViewItem = CType(sl.Items.Item(0), ScatterViewItem)
                     '启动下一个媒体
                     Dim cvs As UcInkCanvas = CType(sv1.Content, UcInkCanvas)
