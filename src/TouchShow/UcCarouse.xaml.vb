@@ -59,8 +59,8 @@ Partial Public Class UcCarouse
                     Me.CarC.ReInitialize()
                 End If
             End If
-            ' Unrecognised values are still stored, with no layout change.
-            mLocation_ = value
+            ' Unrecognised values are still stored, in lower case, with no layout change.
+            mLocation_ = obj
         End Set
     End Property
 

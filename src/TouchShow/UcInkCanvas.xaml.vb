@@ -34,6 +34,7 @@ Partial Public Class UcInkCanvas
             Return mInkColor
         End Get
         Set(ByVal value)
+            mInkColor = value
             InkCan.DefaultDrawingAttributes.Color = value
         End Set
     End Property
@@ -229,8 +230,20 @@ Partial Public Class UcInkCanvas
         End If
     End Sub
 
+    ' A running DispatcherTimer keeps ticking and keeps the control alive, so it runs only while
+    ' the control is in a window. Before the media opens, MediaOpened starts it.
+    Private Sub UcInkCanvas_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        If mede.NaturalDuration.HasTimeSpan Then timMede.Start()
+    End Sub
+
+    Private Sub UcInkCanvas_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        timMede.Stop()
+    End Sub
+
     Private Sub mede_MediaEnded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles mede.MediaEnded
         bolPlaying = False
+        butPlay.Tag = "0"
+        butPlay.Content = "4"
         ' Rewinds to the start so the next Play begins from the beginning.
         mede.Position = New TimeSpan(0)
     End Sub
