@@ -25,7 +25,7 @@ namespace ExtensionMethods
             if (Int32.TryParse(str, out i))
             {
                 if (i >= 80 & i <= 99) return ("19" + str);
-                if (i >= 0 && i <= 79) return ("20" + str);
+                if (i >= 0 && i <= 79) return ("20" + i.ToString("00"));
                 throw new ArgumentException("日付の形式が不明です。");
             }
 
