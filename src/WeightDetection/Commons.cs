@@ -52,9 +52,10 @@ namespace WeightDetection
         public static SerialPortStream OpenSerialPort(SerialPortConfig config, EventHandler<SerialDataReceivedEventArgs> dataReceivedHandler, out string error)
         {
             error = null;
+            SerialPortStream serialPort = null;
             try
             {
-                var serialPort = new SerialPortStream
+                serialPort = new SerialPortStream
                 {
                     PortName = config.PortName,
                     BaudRate = config.BaudRate,
@@ -68,6 +69,7 @@ namespace WeightDetection
             }
             catch (Exception ex)
             {
+                serialPort?.Dispose();
                 error = ex.Message;
                 return null;
             }

@@ -167,7 +167,7 @@ namespace WeightDetection
         {
             try
             {
-                var mech = PublicClass.dataEntity?.AssetCode ?? PublicClass.dataEntity?.MachineName;
+                var mech = string.IsNullOrEmpty(PublicClass.dataEntity?.AssetCode) ? PublicClass.dataEntity?.MachineName : PublicClass.dataEntity.AssetCode;
                 if (string.IsNullOrWhiteSpace(mech))
                     return;
                 var result = PublicClass.GetMachineStatus(mech);
@@ -192,7 +192,7 @@ namespace WeightDetection
         {
             try
             {
-                var machineNo = PublicClass.dataEntity?.AssetCode ?? PublicClass.dataEntity?.MachineName;
+                var machineNo = string.IsNullOrEmpty(PublicClass.dataEntity?.AssetCode) ? PublicClass.dataEntity?.MachineName : PublicClass.dataEntity.AssetCode;
                 var result = PublicClass.ChangeMachineStatus(machineNo, status);
                 if (IsApiSuccess(result))
                     SetLocalStatus(status);

@@ -12,7 +12,7 @@ namespace WeightDetection
         static void Main(string[] args)
         {
             bool createNew = true;
-            mutex = new System.Threading.Mutex(true, "Global\\WeightDetection");
+            mutex = new System.Threading.Mutex(true, "Global\\WeightDetection", out bool owned);
             try
             {
                 createNew = true;
@@ -23,11 +23,11 @@ namespace WeightDetection
                     Application.SetCompatibleTextRenderingDefault(false);
                     Application.ThreadException += (s, ex) =>
                     {
-                        System.IO.File.WriteAllText(@"C:\Users\Administrator\.qclaw\workspace\touch_error.txt", ex.Exception.ToString());
+                        System.IO.File.WriteAllText(System.IO.Path.Combine(Application.StartupPath, "touch_error.txt"), ex.Exception.ToString());
                     };
                     AppDomain.CurrentDomain.UnhandledException += (s, ex) =>
                     {
-                        System.IO.File.WriteAllText(@"C:\Users\Administrator\.qclaw\workspace\touch_error.txt", ex.ExceptionObject.ToString());
+                        System.IO.File.WriteAllText(System.IO.Path.Combine(Application.StartupPath, "touch_error.txt"), ex.ExceptionObject.ToString());
                     };
                     if (args.Length > 0 && args[0].Equals("pojuan", StringComparison.OrdinalIgnoreCase))
                     {
@@ -80,7 +80,7 @@ namespace WeightDetection
             {
                 if (mutex != null)
                 {
-                    if (createNew)
+                    if (createNew && owned)
                         mutex.ReleaseMutex();
                     mutex.Dispose();
                 }

@@ -542,6 +542,8 @@ namespace WeightDetection
         {
             CurrentSessionId = null;
             CurrentWorkId = null;
+            CurrentUsercode = null;
+            CurrentUserName = null;
         }
         
         // 统一的API调用方法，自动添加Header
