@@ -171,6 +171,7 @@ namespace WeightDetection
                 frmMain.ShowDialog();
                 frmMain.BringToFront();
                 frmMain.Focus();
+                frmMain.Dispose();
             }
             catch (Exception ex)
             {

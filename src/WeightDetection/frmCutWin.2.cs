@@ -134,6 +134,7 @@ namespace WeightDetection
                         {
                             Sunny.UI.FormEx.ShowErrorDialog2(this, "获取工单信息失败：" + (billResponse?.msg ?? "未知错误"), false, 0);
                         });
+                        return;
                     }
                     // 获取面料信息
                     SafeInvoke(() =>
@@ -182,13 +183,13 @@ namespace WeightDetection
 
         private void getFabricList()
         {
+            string spec = lblSpec.Text;
             // 在后台获取数据
             System.Threading.Tasks.Task.Run(() =>
             {
                 try
                 {
                     // 获取面料信息
-                    string spec = lblSpec.Text;
                     PublicClass.FabricInfoResponse fabricResponse = PublicClass.GetFabricInfo(lastBillData.billid,"切割", spec);
 
                     // 在UI线程更新面料信息

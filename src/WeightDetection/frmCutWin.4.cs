@@ -47,7 +47,7 @@ namespace WeightDetection
                 this.context.form.txtCheckId.Text = this.parseResult.data.checkcode ?? "";
                 this.context.form.txtViewCount.Text = this.parseResult.data.ycount ?? "0";
                 this.context.form.txtRemark.Text = this.parseResult.data.remark ?? this.context.fabricBarcode;
-                Task.Run(this.context.saveAction ?? (this.context.saveAction = new Action(this.context.Save)));
+                this.context.form.BeginInvoke(this.context.saveAction ?? (this.context.saveAction = new Action(this.context.Save)));
                 PublicClass.WriteLog("FABRIC_PARSE", this.context.axis + "解析甲方检验条码成功: " + this.context.fabricBarcode);
             }
 

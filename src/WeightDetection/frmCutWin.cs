@@ -257,14 +257,13 @@ namespace WeightDetection
             // 读取卡盘运动状态
             var axisMotionStatus = await plcClient.ReadAxisMotionStatusAsync();
 
-            this.SafeInvoke(() => this.Text = previousAxis1ChuckOpen+"/"+previousAxis2ChuckOpen.ToString()+"/"+axisMotionStatus.ToString());
+            System.Diagnostics.Debug.WriteLine(previousAxis1ChuckOpen+"/"+previousAxis2ChuckOpen.ToString()+"/"+axisMotionStatus.ToString());
             bool isNewFabric = false;
             bool isNewFabric2 = false;
             if (axis1Status.Item1)
             {
                 PublicClass.WriteIni("卡盘", "轴1", "");
                 previousAxis1ChuckOpen = true;
-                return;
             }
             
             if (previousAxis1ChuckOpen && !swAxis1.Active) // 卡盘关闭状态
@@ -286,7 +285,6 @@ namespace WeightDetection
             {
                 PublicClass.WriteIni("卡盘", "轴2", "");
                 previousAxis2ChuckOpen = true;
-                return;
             }
             
             if (previousAxis2ChuckOpen && !swAxis2.Active) // 卡盘关闭状态

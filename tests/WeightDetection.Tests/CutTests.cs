@@ -104,6 +104,25 @@ namespace WeightDetection.Tests
         }
 
         [Fact]
+        public void FailedBillQueryLooksUpNoFabrics()
+        {
+            MesServer.Start();
+            PublicClass.getDataEntity();
+            PublicClass.dataEntity.MesApiUrl = "http://127.0.0.1:9";
+            Ui.Messages.Clear();
+            using (var cut = new frmCut("裁床操作员", "op01"))
+            {
+                var win = (frmCutWin)Ui.Call(cut, "CreateJobForm", "裁床操作员", "op01", "WO-C001", "P1001");
+                win.Show();
+                Assert.True(Ui.WaitFor(() => Ui.Messages.Any(m => m.StartsWith("获取工单信息失败"))));
+                Ui.WaitFor(() => false, 1000);
+                Assert.DoesNotContain(Ui.Messages, m => m.StartsWith("获取面料信息失败"));
+                win.Close();
+            }
+            PublicClass.getDataEntity();
+        }
+
+        [Fact]
         public void PrintWritesTheSelectedFabricsCuttingLabel()
         {
             var win = Open("WO-C001", "P1001");
@@ -180,6 +199,25 @@ namespace WeightDetection.Tests
                 // the dialog waits 20 s after the chuck closes before it reads the barcode
                 Assert.True(Ui.WaitFor(() => Row(win, "FAB-0002") != null, 40000));
                 Assert.Equal("FAB-0002", PublicClass.ReadIni("卡盘", "轴1"));
+            }
+            finally
+            {
+                win.Close();
+                File.Delete(Plc);
+            }
+        }
+
+        [Fact]
+        public void ChuckTwoClosedIsReadWhileChuckOneStaysOpen()
+        {
+            SetPlc("DB1.DBX0.0 = 1\nDB1.DBX0.1 = 1\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0003\n");
+            var win = Open("WO-C001", "P1001");
+            try
+            {
+                Assert.True(Ui.WaitFor(() => Ui.Get<UISwitch>(win, "swAxis2").Active));
+                SetPlc("DB1.DBX0.0 = 1\nDB1.DBX0.1 = 0\nDB1.DBW2 = 0\nDB1.STRING4 = FAB-0003\n");
+                Assert.True(Ui.WaitFor(() => Row(win, "FAB-0003") != null, 40000));
+                Assert.Equal("FAB-0003", PublicClass.ReadIni("卡盘", "轴2"));
             }
             finally
             {

@@ -123,10 +123,18 @@ namespace WeightDetection.Tests
             Ui.Get<UITextBox>(check, "query").Text = "WO-Q001";
             Ui.Call(check, "BtnSearch_Click", null, EventArgs.Empty);
             Assert.Equal(1, grid.TotalRecords);
-            var opened = (frmMain)Ui.Modal(() => Ui.Call(check, "GridBill_RowDoubleClick", null, new DataGridViewCellEventArgs(0, 0)));
-            Assert.Contains("WO-Q001", Text(opened, "lblBill"));
-            Assert.Equal(2, Ui.Get<UIFlowLayoutPanel>(opened, "flpPartList").Controls.Count);
-            opened.Dispose();
+            string bill = null;
+            int parts = 0;
+            // read while the dialog is up: frmCut disposes it once it closes
+            var opened = Ui.Modal(() => Ui.Call(check, "GridBill_RowDoubleClick", null, new DataGridViewCellEventArgs(0, 0)), DialogResult.Cancel, () =>
+            {
+                var frm = Application.OpenForms.OfType<frmMain>().Single();
+                Ui.WaitFor(() => Ui.Get<UIFlowLayoutPanel>(frm, "flpPartList").Controls.Count == 2);
+                (bill, parts) = (Text(frm, "lblBill"), Ui.Get<UIFlowLayoutPanel>(frm, "flpPartList").Controls.Count);
+            });
+            Assert.IsType<frmMain>(opened);
+            Assert.Contains("WO-Q001", bill);
+            Assert.Equal(2, parts);
             check.Dispose();
         }
     }
