@@ -554,6 +554,7 @@ namespace WeightDetection
             foreach (Control c in removeList)
             {
                 uiPanel1.Controls.Remove(c);
+                c.Dispose();
             }
 
             // 定义控件位置和大小
@@ -632,7 +633,8 @@ namespace WeightDetection
 
                     datePicker.Location = new Point(startX + 85, startY);
                     datePicker.Size = new Size(230, 32);
-                    datePicker.Tag = itemParts[1];
+                    datePicker.TagString = itemParts[1];
+                    datePicker.Name = "com_" + index.ToString();
                     inputControl = datePicker;
 
                     maxIndex++;
@@ -822,9 +824,9 @@ namespace WeightDetection
                     {
                         string tagValue = datePicker.TagString.Replace("?", datePicker.Value.ToString("yyyy-MM-dd"));
 
-                        var datePicker2 = (UIDatePicker)this._queryControls["end_" + tag];
-
-                        tagValue = tagValue.Replace("*", datePicker2.Value.ToString("yyyy-MM-dd"));
+                        // A single date (date1) has no end picker.
+                        if (this._queryControls.TryGetValue("end_" + tag, out Control datePicker2))
+                            tagValue = tagValue.Replace("*", ((UIDatePicker)datePicker2).Value.ToString("yyyy-MM-dd"));
 
                         return tagValue;
 

@@ -66,7 +66,7 @@ namespace WeightDetection
         private int _totalRecords = 0;
         /// <summary>
         /// Holds the caller's list by reference, not a copy, so Clear() also empties the list the
-        /// caller passed in. Only list sources replace it.
+        /// caller passed in. List sources replace it, and a DataTable source empties it.
         /// </summary>
         private List<object> _allData = new List<object>();
         private bool _showPagination = true;
@@ -189,18 +189,21 @@ namespace WeightDetection
                     // the page of the previous source.
                     _currentPage = 1;
                     UpdatePagination();
-                    // On an empty list BindCurrentPageData returns at once, so the grid keeps its
-                    // current DataSource while the counts drop to zero and the panel hides.
+                    // On an empty list BindCurrentPageData returns at once, so the rows of the
+                    // previous list are cleared here while the counts drop to zero and the panel hides.
+                    if (_allData.Count == 0) uiDataGridView1.DataSource = null;
                     BindCurrentPageData();
                     UpdatePaginationVisibility();
                 }
                 else
                 {
-                    // Any non-list value is bound to the inner grid as is, without paging, and
-                    // _allData keeps the last list.
+                    // Any non-list value is bound to the inner grid as is, without paging. Other
+                    // values leave _allData with the last list; a DataTable empties it, so
+                    // paging and the selection helpers no longer reach that list's items.
                     uiDataGridView1.DataSource = value;
                     if (value is DataTable dataTable)
                     {
+                        _allData = new List<object>();
                         // A DataTable is shown whole. Its row count only feeds the page label and
                         // panel visibility, so 45 rows at size 10 show all 45 rows under a label
                         // of 5 pages.
@@ -494,9 +497,11 @@ namespace WeightDetection
                 {
                     System.Diagnostics.Debug.WriteLine("尝试从配置文件加载列配置...");
                     // The file is reloaded on every bind, which rebuilds the grid's columns and
-                    // also applies the file's PageSize and other flags. The slice above was
-                    // already taken with the size in effect before this load.
+                    // also applies the file's other flags. The slice above was already taken with
+                    // the size in effect before this load, so that size is kept.
+                    int pageSize = _pageSize;
                     LoadConfigurationFromFile(); // 强制重新加载配置
+                    PageSize = pageSize;
                 }
 
                 // Columns that already exist, whether restored from the file, built in the
@@ -527,9 +532,9 @@ namespace WeightDetection
                         if (prop != null)
                         {
                             // Two grid columns that map to the same name make this Add throw a
-                            // duplicate-name exception. Nullable<T> property types also make it
-                            // throw, since DataTable columns reject them.
-                            dataTable.Columns.Add(colName, prop.PropertyType);
+                            // duplicate-name exception. DataTable columns reject Nullable<T>, so
+                            // such a property gets a column of its underlying type.
+                            dataTable.Columns.Add(colName, Nullable.GetUnderlyingType(prop.PropertyType) ?? prop.PropertyType);
                         }
                         else
                         {
@@ -570,7 +575,7 @@ namespace WeightDetection
                     {
                         // Without configured columns every property becomes a column, in the order
                         // GetProperties returns them.
-                        dataTable.Columns.Add(prop.Name, prop.PropertyType);
+                        dataTable.Columns.Add(prop.Name, Nullable.GetUnderlyingType(prop.PropertyType) ?? prop.PropertyType);
                     }
 
                     foreach (var item in currentPageData)
@@ -1078,8 +1083,8 @@ namespace WeightDetection
 
         /// <summary>
         /// Returns the DataRow itself when a table is bound. The list branch applies when the grid
-        /// holds a List&lt;object&gt; directly, as after CreateColumnsFromDataSource, and still
-        /// adds the page offset.
+        /// holds a List&lt;object&gt; directly, as after CreateColumnsFromDataSource, and adds no
+        /// page offset.
         /// </summary>
         public object GetSelectedRowDataFromDataSource()
         {
@@ -1099,7 +1104,8 @@ namespace WeightDetection
                     var listData = uiDataGridView1.DataSource as List<object>;
                     if (listData != null)
                     {
-                        int originalIndex = (_currentPage - 1) * _pageSize + rowIndex;
+                        // The whole list is bound, so the grid row is the list index.
+                        int originalIndex = rowIndex;
                         if (originalIndex >= 0 && originalIndex < listData.Count)
                         {
                             return listData[originalIndex];
@@ -1245,8 +1251,13 @@ namespace WeightDetection
 
         public void BindData(object dataSource)
         {
-            // Does nothing at all while AutoCreateColumns is true.
-            if (!AutoCreateColumns)
+            // While AutoCreateColumns is true the columns are created from the data, which is
+            // bound whole.
+            if (AutoCreateColumns)
+            {
+                CreateColumnsFromDataSource(dataSource);
+            }
+            else
             {
                 if (dataSource is List<object> listData)
                 {
@@ -1254,6 +1265,7 @@ namespace WeightDetection
                     _totalRecords = _allData.Count;
                     _currentPage = 1;
                     UpdatePagination();
+                    if (_allData.Count == 0) uiDataGridView1.DataSource = null;
                     BindCurrentPageData();
                     UpdatePaginationVisibility();
                 }

@@ -34,6 +34,17 @@ namespace WeightDetection.Tests
         }
 
         [Fact]
+        public void SingleDateConditionFiltersTheSearch()
+        {
+            using (var frm = OpenReport())
+            {
+                var grid = Ui.Get<FDataGridView>(frm, "fDataGridView1");
+                grid.InitializeQueryConditions("业务日期:|billdate = '?'|date1;");
+                Assert.Contains($"billdate = '{DateTime.Now:yyyy-MM-dd}'", grid.GetAllQueryValues().Values);
+            }
+        }
+
+        [Fact]
         public void RowOpensCuttingOrInspectionDialog()
         {
             using (var frm = OpenReport())
@@ -158,6 +169,79 @@ namespace WeightDetection.Tests
                 Ui.Get<Button>(grid, "btnNext").PerformClick();
                 Assert.Equal(2, grid.CurrentPage);
                 Assert.Equal(bills.Last().billcode, grid.GetCellValue(0, "billcode"));
+            }
+        }
+
+        [Fact]
+        public void FzGridKeepsThePageSizeChosenWhileItsLayoutIsSaved()
+        {
+            MesServer.Start();
+            PublicClass.getDataEntity();
+            using (var frm = new frmCut("管理员", "admin"))
+            {
+                frm.Show();
+                var grid = Ui.Get<fzGrid>(frm, "gridBill");
+                Ui.Get<Sunny.UI.UISwitch>(frm, "uiReview").Active = true;
+                Ui.Get<Button>(frm, "btnSearch").PerformClick();
+                // a saved layout with no columns, as ClearColumns(true) writes
+                System.IO.Directory.CreateDirectory("grid");
+                System.IO.File.WriteAllText(grid.ConfigFilePath, "{ \"PageSize\": 10, \"ShowPagination\": true }");
+                try
+                {
+                    Ui.Get<ComboBox>(grid, "cmbPageSize").SelectedIndex = 0;
+                    Assert.Equal(5, grid.PageSize);
+                }
+                finally
+                {
+                    System.IO.File.Delete(grid.ConfigFilePath);
+                }
+            }
+        }
+
+        public class Item
+        {
+            public string code { get; set; }
+            public int? qty { get; set; }
+        }
+
+        [Fact]
+        public void FzGridBindsListsAndTables()
+        {
+            var items = Enumerable.Range(1, 12).Select(i => (object)new Item { code = "I" + i, qty = i % 2 == 0 ? i : (int?)null }).ToList();
+            using (var form = new Form())
+            {
+                var grid = new fzGrid { AllowUserToAddRows = false };
+                form.Controls.Add(grid);
+                form.Show();
+                var view = Ui.Get<Sunny.UI.UIDataGridView>(grid, "uiDataGridView1");
+                // optional numbers, under configured columns and under columns made from the properties
+                grid.AddColumn("qty", "数量", 80, 1);
+                grid.DataSource = items;
+                Assert.Equal(2, grid.GetCellValue(1, "qty"));
+                grid.ClearColumns();
+                grid.DataSource = items;
+                Assert.Equal(10, view.Rows.Count);
+                // the whole list bound while on page 2: the grid row is the list index
+                grid.NextPage();
+                grid.CreateColumnsFromDataSource(items);
+                view.Rows[0].Selected = true;
+                Assert.Same(items[0], grid.GetSelectedRowDataFromDataSource());
+                // a table after a list: neither the selection nor paging reach the list's items
+                var table = new System.Data.DataTable();
+                table.Columns.Add("code");
+                for (int i = 0; i < 15; i++) table.Rows.Add("T" + i);
+                grid.DataSource = table;
+                view.Rows[0].Selected = true;
+                Assert.Null(grid.GetSelectedRowData());
+                grid.NextPage();
+                Assert.Same(table, grid.DataSource);
+                // an empty list clears the rows
+                grid.DataSource = items;
+                grid.DataSource = new List<object>();
+                Assert.Equal(0, view.Rows.Count);
+                // with AutoCreateColumns, BindData shows the list
+                grid.BindData(items);
+                Assert.Equal(12, view.Rows.Count);
             }
         }
     }
