@@ -1322,14 +1322,21 @@ namespace WeightDetection
                     }
                     catch { /* ignore */ }
 
-                    taskIdMap.Remove(e.RowIndex);
-                    dgvTaskList.Rows.RemoveAt(e.RowIndex);
-                    // Keys above the removed row shift down by one to follow the grid. With rows
-                    // 0, 1 and 2 and row 1 removed, key 2 becomes 1 and key 0 stays.
-                    var shiftedMap = new Dictionary<int, int>();
-                    foreach (var kv in taskIdMap)
-                        shiftedMap[kv.Key > e.RowIndex ? kv.Key - 1 : kv.Key] = kv.Value;
-                    taskIdMap = shiftedMap;
+                    // A reload during the dialog or the request rebuilds the grid and the map, so
+                    // the task's row is found again by its id. If the reload already left the task
+                    // out, no row is removed.
+                    int rowIndex = taskIdMap.Where(kv => kv.Value == taskId).Select(kv => kv.Key).DefaultIfEmpty(-1).First();
+                    if (rowIndex >= 0)
+                    {
+                        taskIdMap.Remove(rowIndex);
+                        dgvTaskList.Rows.RemoveAt(rowIndex);
+                        // Keys above the removed row shift down by one to follow the grid. With
+                        // rows 0, 1 and 2 and row 1 removed, key 2 becomes 1 and key 0 stays.
+                        var shiftedMap = new Dictionary<int, int>();
+                        foreach (var kv in taskIdMap)
+                            shiftedMap[kv.Key > rowIndex ? kv.Key - 1 : kv.Key] = kv.Value;
+                        taskIdMap = shiftedMap;
+                    }
                     lblTaskListTitle.Text = $"回冲列表 ({dgvTaskList.Rows.Count})";
                     ShowSuccessTip("已删除");
                 }
@@ -1567,7 +1574,7 @@ namespace WeightDetection
             string shelfNo = row.Cells[COL_BIND_SHELF].Value?.ToString() ?? "";
             if (string.IsNullOrEmpty(shelfNo)) return;
 
-            await ConfirmBindRow(e.RowIndex, shelfNo);
+            await ConfirmBindRow(shelfNo);
         }
 
         private async void dgvBindList2_CellContentClick(object sender, DataGridViewCellEventArgs e)
@@ -1580,10 +1587,10 @@ namespace WeightDetection
             string shelfNo = row.Cells[COL_BIND_SHELF].Value?.ToString() ?? "";
             if (string.IsNullOrEmpty(shelfNo)) return;
 
-            await ConfirmReturnRow(e.RowIndex, shelfNo);
+            await ConfirmReturnRow(shelfNo);
         }
 
-        private async Task ConfirmReturnRow(int rowIndex, string shelfNo)
+        private async Task ConfirmReturnRow(string shelfNo)
         {
             // The row is removed only after a Yes and a reply with code "0". A failure shows the
             // reply msg or the exception text and keeps the row.
@@ -1606,16 +1613,20 @@ namespace WeightDetection
                 ShowErrorTip("操作异常: " + ex.Message);
                 return;
             }
-            dgvBindList2.Rows.RemoveAt(rowIndex);
+            // The row is found by its shelf number at this point: a reload during the dialog or the
+            // request rebuilds the grid, so the clicked index may name another row by now. If the
+            // reload already left the shelf out, no row is removed.
+            var doneRow = dgvBindList2.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
+            if (doneRow != null) dgvBindList2.Rows.Remove(doneRow);
             // The title is recounted from the remaining rows.
             lblBind2Title.Text = GetListTitle("退回列表", dgvBindList2.Rows.Count);
             ShowSuccessTip("已完成退回");
         }
 
-        private async Task ConfirmBindRow(int rowIndex, string shelfNo)
+        private async Task ConfirmBindRow(string shelfNo)
         {
-            // Same flow for binds, identified by bagnumber; completing a bind removes it from the
-            // pending list.
+            // Same flow for binds, identified by bagnumber, and the same lookup of the row by shelf
+            // number; completing a bind removes it from the pending list.
             var ret = MessageBox.Show($"确认 {shelfNo} 的收料吗？", "确认完成",
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question);
             if (ret != DialogResult.Yes) return;
@@ -1634,7 +1645,8 @@ namespace WeightDetection
                 ShowErrorTip("操作异常: " + ex.Message);
                 return;
             }
-            dgvBindList.Rows.RemoveAt(rowIndex);
+            var doneRow = dgvBindList.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
+            if (doneRow != null) dgvBindList.Rows.Remove(doneRow);
             lblBindTitle.Text = GetListTitle("绑定列表", dgvBindList.Rows.Count);
             ShowSuccessTip("已完成绑定");
         }

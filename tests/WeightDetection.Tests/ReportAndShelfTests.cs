@@ -139,6 +139,54 @@ namespace WeightDetection.Tests
             }
         }
 
+        /// <summary>
+        /// Clicks the row keyed keys[1] in column col; while the confirm dialog is up, the row keyed keys[0] is
+        /// finished on the server by finishFirst and the lists reload, so the rows move up. Then the chosen row
+        /// must be the one gone after the answer Yes, and the row keyed keys[2] must stay.
+        /// </summary>
+        private static void ConfirmAfterReload(frmBindShelf frm, string grid, int col, string[] keys, Func<DataGridViewRow, string> finishFirst, string tip)
+        {
+            var list = Ui.Get<DataGridView>(frm, grid);
+            Func<string, DataGridViewRow> rowOf = k => list.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (string)r.Cells[1].Value == k);
+            Assert.True(Ui.WaitFor(() => keys.All(k => rowOf(k) != null)));
+            Ui.Messages.Clear();
+            Ui.Modal(() => Ui.Call(frm, grid + "_CellContentClick", list, new DataGridViewCellEventArgs(col, rowOf(keys[1]).Index)), DialogResult.Yes, () =>
+            {
+                using (var web = new System.Net.WebClient()) web.DownloadString(MesServer.Start() + finishFirst(rowOf(keys[0])));
+                Ui.Call(frm, "RefreshTimer_Tick", frm, EventArgs.Empty);
+                Assert.True(Ui.WaitFor(() => rowOf(keys[0]) == null && rowOf(keys[2]) != null));
+            });
+            Assert.True(Ui.WaitFor(() => Ui.Messages.Contains(tip)));
+            Assert.Null(rowOf(keys[1]));
+            Assert.NotNull(rowOf(keys[2]));
+        }
+
+        [Fact]
+        public void ConfirmAfterReloadFinishesTheChosenRow()
+        {
+            string url = MesServer.Start(), tag = DateTime.Now.ToString("HHmmssfff");
+            var shelves = new[] { "A", "B", "C" }.Select(x => "R" + tag + x).ToArray();
+            var tasks = new[] { "A", "B", "C" }.Select(x => "TK" + tag + x).ToArray();
+            using (var web = new System.Net.WebClient())
+                for (int i = 0; i < 3; i++)
+                {
+                    web.UploadValues(url + "/mes/saveBind", new System.Collections.Specialized.NameValueCollection { { "shelfNo", shelves[i] }, { "boxList", "B1" }, { "productLine", "产线1" } });
+                    web.UploadValues(url + "/mes/saveReturn", new System.Collections.Specialized.NameValueCollection { { "returnNo", shelves[i] }, { "boxList", "B1" }, { "oncountList", "1" }, { "productLine", "产线1" } });
+                    web.UploadValues(url + "/mes/saveTask", new System.Collections.Specialized.NameValueCollection { { "taskNo", tasks[i] }, { "material", "M1" }, { "productLine", "产线1" } });
+                }
+            using (var frm = OpenShelf("task"))
+            {
+                ConfirmAfterReload(frm, "dgvBindList", 0, shelves, r => "/mes/completeBind?bagnumber=" + shelves[0], "已完成绑定");
+                ConfirmAfterReload(frm, "dgvBindList2", 0, shelves, r => "/mes/completeReturn?returnNo=" + shelves[0], "已完成退回");
+                Func<DataGridViewRow, int> idOf = r => Ui.Get<Dictionary<int, int>>(frm, "taskIdMap")[r.Index];
+                int firstId = 0;
+                ConfirmAfterReload(frm, "dgvTaskList", 5, tasks, r => "/mes/deleteTask?id=" + (firstId = idOf(r)), "已删除");
+                // the id map still gives the remaining task its own id
+                var rest = Ui.Get<DataGridView>(frm, "dgvTaskList").Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[1].Value == tasks[2]);
+                Assert.Equal(firstId + 2, idOf(rest));
+            }
+        }
+
         [Fact]
         public void FzGridPagesTheBillList()
         {

@@ -164,23 +164,26 @@ namespace WeightDetection.Tests
 
         /// <summary>
         /// Runs an action that opens a modal form (a dialog or a WinForms MessageBox); once the form
-        /// shows it is closed with the given result, and returned.
+        /// shows it is closed with the given result, and returned. whileShown runs first, while the form is up.
         /// </summary>
-        public static Form Modal(Action open, DialogResult answer = DialogResult.Cancel)
+        public static Form Modal(Action open, DialogResult answer = DialogResult.Cancel, Action whileShown = null)
         {
             var before = new HashSet<Form>(Application.OpenForms.Cast<Form>());
             Form shown = null;
+            Exception failed = null;
             var timer = new System.Windows.Forms.Timer { Interval = 100 };
             timer.Tick += (s, e) =>
             {
                 var f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => !before.Contains(x) && x.Visible && x.Modal);
                 if (f == null) return;
                 timer.Stop();
+                try { whileShown?.Invoke(); } catch (Exception ex) { failed = ex; }
                 shown = f;
                 f.DialogResult = answer;
             };
             timer.Start();
             try { open(); } finally { timer.Dispose(); }
+            if (failed != null) System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failed).Throw();
             return shown;
         }
 
