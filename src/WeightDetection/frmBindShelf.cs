@@ -1280,12 +1280,21 @@ namespace WeightDetection
             {
                 try
                 {
-                    // The completion reply and any exception are ignored, and the row is shown as
-                    // done either way.
+                    // The row is shown as done only after a reply with code "0". A failure shows
+                    // the reply msg or the exception text and leaves the row open.
                     string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/completeTask?id={taskId}";
-                    await PublicClass.AsyncRequestWebAPI(null, url);
+                    var result = await PublicClass.AsyncRequestWebAPI(null, url);
+                    if (result == null || result.code != "0")
+                    {
+                        ShowErrorTip("操作失败: " + result?.msg);
+                        return;
+                    }
                 }
-                catch { /* 忽略，状态改变不影响界面绘制 */ }
+                catch (Exception ex)
+                {
+                    ShowErrorTip("操作异常: " + ex.Message);
+                    return;
+                }
 
                 // 前端同步变绿
                 row.Cells[COL_CHECK].Value = "✓";
@@ -1315,12 +1324,20 @@ namespace WeightDetection
                 {
                     try
                     {
-                        // As with completion, the delete reply is not checked, and the row is
-                        // removed from the grid after a Yes.
+                        // As with completion, the row is removed only after a reply with code "0".
                         string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/deleteTask?id={taskId}";
-                        await PublicClass.AsyncRequestWebAPI(null, url);
+                        var result = await PublicClass.AsyncRequestWebAPI(null, url);
+                        if (result == null || result.code != "0")
+                        {
+                            ShowErrorTip("操作失败: " + result?.msg);
+                            return;
+                        }
                     }
-                    catch { /* ignore */ }
+                    catch (Exception ex)
+                    {
+                        ShowErrorTip("操作异常: " + ex.Message);
+                        return;
+                    }
 
                     // A reload during the dialog or the request rebuilds the grid and the map, so
                     // the task's row is found again by its id. If the reload already left the task
