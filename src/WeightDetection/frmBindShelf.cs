@@ -1205,6 +1205,11 @@ namespace WeightDetection
 
                     if (list != null)
                     {
+                        // Cleared again before filling: another load that overlapped this one may
+                        // have filled the grid meanwhile, for example the two loads after a
+                        // backflush scan, and its rows would otherwise stay twice.
+                        taskIdMap.Clear();
+                        dgvTaskList.Rows.Clear();
                         foreach (var item in list)
                         {
                             // Missing fields fall back to id 0, qty "1" and status "0".
