@@ -391,11 +391,12 @@ namespace WeightDetection
                 barcodeBuffer.Append(data);
                 string current = barcodeBuffer.ToString();
 
-                // A barcode ends at whichever of CR or LF comes first.
+                // A barcode ends at whichever of CR or LF comes first. Each pass of the loop takes
+                // one barcode, so two scans read in the same call are both handled.
                 int pos = current.IndexOf('\r');
                 int posLF = current.IndexOf('\n');
 
-                if (pos >= 0 || posLF >= 0)
+                while (pos >= 0 || posLF >= 0)
                 {
                     // Example: buffer "AB12\r\nCD" gives pos 4 and posLF 5, so firstEnd is 4 and
                     // the barcode is "AB12".
@@ -414,7 +415,7 @@ namespace WeightDetection
                         skip++;
 
                     // The buffer keeps only the text after the terminators, where it waits for the
-                    // next DataReceived call.
+                    // next pass or, without a terminator, the next DataReceived call.
                     barcodeBuffer.Clear();
                     if (skip < current.Length)
                         barcodeBuffer.Append(current.Substring(skip));
@@ -427,8 +428,11 @@ namespace WeightDetection
                         // so scans are handled in arrival order.
                         this.Invoke(new Action(() => HandleBarcode(barcode)));
                     }
+                    current = barcodeBuffer.ToString();
+                    pos = current.IndexOf('\r');
+                    posLF = current.IndexOf('\n');
                 }
-                else if (barcodeBuffer.Length > 200)
+                if (barcodeBuffer.Length > 200)
                 {
                     // With no terminator after more than 200 characters, the whole buffer is taken
                     // as one barcode, so the buffer cannot grow without limit.
