@@ -391,11 +391,12 @@ namespace WeightDetection
                 barcodeBuffer.Append(data);
                 string current = barcodeBuffer.ToString();
 
-                // A barcode ends at whichever of CR or LF comes first.
+                // A barcode ends at whichever of CR or LF comes first. Each pass of the loop takes
+                // one barcode, so two scans read in the same call are both handled.
                 int pos = current.IndexOf('\r');
                 int posLF = current.IndexOf('\n');
 
-                if (pos >= 0 || posLF >= 0)
+                while (pos >= 0 || posLF >= 0)
                 {
                     // Example: buffer "AB12\r\nCD" gives pos 4 and posLF 5, so firstEnd is 4 and
                     // the barcode is "AB12".
@@ -414,7 +415,7 @@ namespace WeightDetection
                         skip++;
 
                     // The buffer keeps only the text after the terminators, where it waits for the
-                    // next DataReceived call.
+                    // next pass or, without a terminator, the next DataReceived call.
                     barcodeBuffer.Clear();
                     if (skip < current.Length)
                         barcodeBuffer.Append(current.Substring(skip));
@@ -427,8 +428,11 @@ namespace WeightDetection
                         // so scans are handled in arrival order.
                         this.Invoke(new Action(() => HandleBarcode(barcode)));
                     }
+                    current = barcodeBuffer.ToString();
+                    pos = current.IndexOf('\r');
+                    posLF = current.IndexOf('\n');
                 }
-                else if (barcodeBuffer.Length > 200)
+                if (barcodeBuffer.Length > 200)
                 {
                     // With no terminator after more than 200 characters, the whole buffer is taken
                     // as one barcode, so the buffer cannot grow without limit.
@@ -1205,6 +1209,11 @@ namespace WeightDetection
 
                     if (list != null)
                     {
+                        // Cleared again before filling: another load that overlapped this one may
+                        // have filled the grid meanwhile, for example the two loads after a
+                        // backflush scan, and its rows would otherwise stay twice.
+                        taskIdMap.Clear();
+                        dgvTaskList.Rows.Clear();
                         foreach (var item in list)
                         {
                             // Missing fields fall back to id 0, qty "1" and status "0".
@@ -1280,12 +1289,21 @@ namespace WeightDetection
             {
                 try
                 {
-                    // The completion reply and any exception are ignored, and the row is shown as
-                    // done either way.
+                    // The row is shown as done only after a reply with code "0". A failure shows
+                    // the reply msg or the exception text and leaves the row open.
                     string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/completeTask?id={taskId}";
-                    await PublicClass.AsyncRequestWebAPI(null, url);
+                    var result = await PublicClass.AsyncRequestWebAPI(null, url);
+                    if (result == null || result.code != "0")
+                    {
+                        ShowErrorTip("操作失败: " + result?.msg);
+                        return;
+                    }
                 }
-                catch { /* 忽略，状态改变不影响界面绘制 */ }
+                catch (Exception ex)
+                {
+                    ShowErrorTip("操作异常: " + ex.Message);
+                    return;
+                }
 
                 // 前端同步变绿
                 row.Cells[COL_CHECK].Value = "✓";
@@ -1315,21 +1333,36 @@ namespace WeightDetection
                 {
                     try
                     {
-                        // As with completion, the delete reply is not checked, and the row is
-                        // removed from the grid after a Yes.
+                        // As with completion, the row is removed only after a reply with code "0".
                         string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/deleteTask?id={taskId}";
-                        await PublicClass.AsyncRequestWebAPI(null, url);
+                        var result = await PublicClass.AsyncRequestWebAPI(null, url);
+                        if (result == null || result.code != "0")
+                        {
+                            ShowErrorTip("操作失败: " + result?.msg);
+                            return;
+                        }
                     }
-                    catch { /* ignore */ }
+                    catch (Exception ex)
+                    {
+                        ShowErrorTip("操作异常: " + ex.Message);
+                        return;
+                    }
 
-                    taskIdMap.Remove(e.RowIndex);
-                    dgvTaskList.Rows.RemoveAt(e.RowIndex);
-                    // Keys above the removed row shift down by one to follow the grid. With rows
-                    // 0, 1 and 2 and row 1 removed, key 2 becomes 1 and key 0 stays.
-                    var shiftedMap = new Dictionary<int, int>();
-                    foreach (var kv in taskIdMap)
-                        shiftedMap[kv.Key > e.RowIndex ? kv.Key - 1 : kv.Key] = kv.Value;
-                    taskIdMap = shiftedMap;
+                    // A reload during the dialog or the request rebuilds the grid and the map, so
+                    // the task's row is found again by its id. If the reload already left the task
+                    // out, no row is removed.
+                    int rowIndex = taskIdMap.Where(kv => kv.Value == taskId).Select(kv => kv.Key).DefaultIfEmpty(-1).First();
+                    if (rowIndex >= 0)
+                    {
+                        taskIdMap.Remove(rowIndex);
+                        dgvTaskList.Rows.RemoveAt(rowIndex);
+                        // Keys above the removed row shift down by one to follow the grid. With
+                        // rows 0, 1 and 2 and row 1 removed, key 2 becomes 1 and key 0 stays.
+                        var shiftedMap = new Dictionary<int, int>();
+                        foreach (var kv in taskIdMap)
+                            shiftedMap[kv.Key > rowIndex ? kv.Key - 1 : kv.Key] = kv.Value;
+                        taskIdMap = shiftedMap;
+                    }
                     lblTaskListTitle.Text = $"回冲列表 ({dgvTaskList.Rows.Count})";
                     ShowSuccessTip("已删除");
                 }
@@ -1567,7 +1600,7 @@ namespace WeightDetection
             string shelfNo = row.Cells[COL_BIND_SHELF].Value?.ToString() ?? "";
             if (string.IsNullOrEmpty(shelfNo)) return;
 
-            await ConfirmBindRow(e.RowIndex, shelfNo);
+            await ConfirmBindRow(shelfNo);
         }
 
         private async void dgvBindList2_CellContentClick(object sender, DataGridViewCellEventArgs e)
@@ -1580,10 +1613,10 @@ namespace WeightDetection
             string shelfNo = row.Cells[COL_BIND_SHELF].Value?.ToString() ?? "";
             if (string.IsNullOrEmpty(shelfNo)) return;
 
-            await ConfirmReturnRow(e.RowIndex, shelfNo);
+            await ConfirmReturnRow(shelfNo);
         }
 
-        private async Task ConfirmReturnRow(int rowIndex, string shelfNo)
+        private async Task ConfirmReturnRow(string shelfNo)
         {
             // The row is removed only after a Yes and a reply with code "0". A failure shows the
             // reply msg or the exception text and keeps the row.
@@ -1606,16 +1639,20 @@ namespace WeightDetection
                 ShowErrorTip("操作异常: " + ex.Message);
                 return;
             }
-            dgvBindList2.Rows.RemoveAt(rowIndex);
+            // The row is found by its shelf number at this point: a reload during the dialog or the
+            // request rebuilds the grid, so the clicked index may name another row by now. If the
+            // reload already left the shelf out, no row is removed.
+            var doneRow = dgvBindList2.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
+            if (doneRow != null) dgvBindList2.Rows.Remove(doneRow);
             // The title is recounted from the remaining rows.
             lblBind2Title.Text = GetListTitle("退回列表", dgvBindList2.Rows.Count);
             ShowSuccessTip("已完成退回");
         }
 
-        private async Task ConfirmBindRow(int rowIndex, string shelfNo)
+        private async Task ConfirmBindRow(string shelfNo)
         {
-            // Same flow for binds, identified by bagnumber; completing a bind removes it from the
-            // pending list.
+            // Same flow for binds, identified by bagnumber, and the same lookup of the row by shelf
+            // number; completing a bind removes it from the pending list.
             var ret = MessageBox.Show($"确认 {shelfNo} 的收料吗？", "确认完成",
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question);
             if (ret != DialogResult.Yes) return;
@@ -1634,7 +1671,8 @@ namespace WeightDetection
                 ShowErrorTip("操作异常: " + ex.Message);
                 return;
             }
-            dgvBindList.Rows.RemoveAt(rowIndex);
+            var doneRow = dgvBindList.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
+            if (doneRow != null) dgvBindList.Rows.Remove(doneRow);
             lblBindTitle.Text = GetListTitle("绑定列表", dgvBindList.Rows.Count);
             ShowSuccessTip("已完成绑定");
         }
