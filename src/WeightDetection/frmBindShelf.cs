@@ -1287,23 +1287,9 @@ namespace WeightDetection
             // 打勾: 标记完成
             if (e.ColumnIndex == COL_CHECK && checkVal == "○")
             {
-                try
-                {
-                    // The row is shown as done only after a reply with code "0". A failure shows
-                    // the reply msg or the exception text and leaves the row open.
-                    string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/completeTask?id={taskId}";
-                    var result = await PublicClass.AsyncRequestWebAPI(null, url);
-                    if (result == null || result.code != "0")
-                    {
-                        ShowErrorTip("操作失败: " + result?.msg);
-                        return;
-                    }
-                }
-                catch (Exception ex)
-                {
-                    ShowErrorTip("操作异常: " + ex.Message);
-                    return;
-                }
+                // The row is shown as done only after a reply with code "0"; a failure leaves it
+                // open.
+                if (!await RequestSucceeded($"{PublicClass.dataEntity.MesApiUrl}/mes/completeTask?id={taskId}")) return;
 
                 // 前端同步变绿
                 row.Cells[COL_CHECK].Value = "✓";
@@ -1331,22 +1317,8 @@ namespace WeightDetection
 
                 if (ret == DialogResult.Yes)
                 {
-                    try
-                    {
-                        // As with completion, the row is removed only after a reply with code "0".
-                        string url = $"{PublicClass.dataEntity.MesApiUrl}/mes/deleteTask?id={taskId}";
-                        var result = await PublicClass.AsyncRequestWebAPI(null, url);
-                        if (result == null || result.code != "0")
-                        {
-                            ShowErrorTip("操作失败: " + result?.msg);
-                            return;
-                        }
-                    }
-                    catch (Exception ex)
-                    {
-                        ShowErrorTip("操作异常: " + ex.Message);
-                        return;
-                    }
+                    // As with completion, the row is removed only after a reply with code "0".
+                    if (!await RequestSucceeded($"{PublicClass.dataEntity.MesApiUrl}/mes/deleteTask?id={taskId}")) return;
 
                     // A reload during the dialog or the request rebuilds the grid and the map, so
                     // the task's row is found again by its id. If the reload already left the task
@@ -1623,27 +1595,9 @@ namespace WeightDetection
             var ret = MessageBox.Show($"确认 {shelfNo} 的退回吗？", "确认完成",
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question);
             if (ret != DialogResult.Yes) return;
-            try
-            {
-                // The shelf number is sent as returnNo, escaped for the URL.
-                string url = PublicClass.dataEntity.MesApiUrl + "/mes/completeReturn?returnNo=" + Uri.EscapeDataString(shelfNo);
-                var result = await PublicClass.AsyncRequestWebAPI(null, url);
-                if (result == null || result.code != "0")
-                {
-                    ShowErrorTip("操作失败: " + result?.msg);
-                    return;
-                }
-            }
-            catch (Exception ex)
-            {
-                ShowErrorTip("操作异常: " + ex.Message);
-                return;
-            }
-            // The row is found by its shelf number at this point: a reload during the dialog or the
-            // request rebuilds the grid, so the clicked index may name another row by now. If the
-            // reload already left the shelf out, no row is removed.
-            var doneRow = dgvBindList2.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
-            if (doneRow != null) dgvBindList2.Rows.Remove(doneRow);
+            // The shelf number is sent as returnNo, escaped for the URL.
+            if (!await RequestSucceeded(PublicClass.dataEntity.MesApiUrl + "/mes/completeReturn?returnNo=" + Uri.EscapeDataString(shelfNo))) return;
+            RemoveShelfRow(dgvBindList2, shelfNo);
             // The title is recounted from the remaining rows.
             lblBind2Title.Text = GetListTitle("退回列表", dgvBindList2.Rows.Count);
             ShowSuccessTip("已完成退回");
@@ -1656,25 +1610,40 @@ namespace WeightDetection
             var ret = MessageBox.Show($"确认 {shelfNo} 的收料吗？", "确认完成",
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question);
             if (ret != DialogResult.Yes) return;
+            if (!await RequestSucceeded(PublicClass.dataEntity.MesApiUrl + "/mes/completeBind?bagnumber=" + Uri.EscapeDataString(shelfNo))) return;
+            RemoveShelfRow(dgvBindList, shelfNo);
+            lblBindTitle.Text = GetListTitle("绑定列表", dgvBindList.Rows.Count);
+            ShowSuccessTip("已完成绑定");
+        }
+
+        /// <summary>
+        /// Sends a completion or delete request; true only for a reply with code "0". A failure
+        /// shows the reply msg or the exception text.
+        /// </summary>
+        private async Task<bool> RequestSucceeded(string url)
+        {
             try
             {
-                string url = PublicClass.dataEntity.MesApiUrl + "/mes/completeBind?bagnumber=" + Uri.EscapeDataString(shelfNo);
                 var result = await PublicClass.AsyncRequestWebAPI(null, url);
-                if (result == null || result.code != "0")
-                {
-                    ShowErrorTip("操作失败: " + result?.msg);
-                    return;
-                }
+                if (result != null && result.code == "0") return true;
+                ShowErrorTip("操作失败: " + result?.msg);
             }
             catch (Exception ex)
             {
                 ShowErrorTip("操作异常: " + ex.Message);
-                return;
             }
-            var doneRow = dgvBindList.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
-            if (doneRow != null) dgvBindList.Rows.Remove(doneRow);
-            lblBindTitle.Text = GetListTitle("绑定列表", dgvBindList.Rows.Count);
-            ShowSuccessTip("已完成绑定");
+            return false;
+        }
+
+        /// <summary>
+        /// The row is found by its shelf number after the dialog and the request: a reload meanwhile
+        /// rebuilds the grid, so the clicked index may name another row by now. If the reload
+        /// already left the shelf out, no row is removed.
+        /// </summary>
+        private static void RemoveShelfRow(DataGridView grid, string shelfNo)
+        {
+            var doneRow = grid.Rows.Cast<DataGridViewRow>().FirstOrDefault(r => (r.Cells[COL_BIND_SHELF].Value?.ToString() ?? "") == shelfNo);
+            if (doneRow != null) grid.Rows.Remove(doneRow);
         }
 
         private void btnRefreshBind_Click(object sender, EventArgs e)

@@ -1261,13 +1261,8 @@ namespace WeightDetection
             {
                 if (dataSource is List<object> listData)
                 {
-                    _allData = listData;
-                    _totalRecords = _allData.Count;
-                    _currentPage = 1;
-                    UpdatePagination();
-                    if (_allData.Count == 0) uiDataGridView1.DataSource = null;
-                    BindCurrentPageData();
-                    UpdatePaginationVisibility();
+                    // Pages the list as the DataSource setter does.
+                    DataSource = listData;
                 }
                 else
                 {
