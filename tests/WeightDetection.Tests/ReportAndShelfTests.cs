@@ -198,17 +198,24 @@ namespace WeightDetection.Tests
             }
         }
 
-        [Fact]
-        public void FzGridPagesTheBillList()
+        // frmCut's bill list, searched for the bills that wait for the check
+        private static frmCut SearchBills()
         {
             MesServer.Start();
             PublicClass.getDataEntity();
-            using (var frm = new frmCut("管理员", "admin"))
+            var frm = new frmCut("管理员", "admin");
+            frm.Show();
+            Ui.Get<Sunny.UI.UISwitch>(frm, "uiReview").Active = true;
+            Ui.Get<Button>(frm, "btnSearch").PerformClick();
+            return frm;
+        }
+
+        [Fact]
+        public void FzGridPagesTheBillList()
+        {
+            using (var frm = SearchBills())
             {
-                frm.Show();
                 var grid = Ui.Get<fzGrid>(frm, "gridBill");
-                Ui.Get<Sunny.UI.UISwitch>(frm, "uiReview").Active = true;
-                Ui.Get<Button>(frm, "btnSearch").PerformClick();
                 var bills = Ui.Get<List<PublicClass.BillData>>(frm, "_billList");
                 Assert.True(bills.Count > 1);
                 Assert.Equal(bills.Count, grid.TotalRecords);
@@ -223,14 +230,9 @@ namespace WeightDetection.Tests
         [Fact]
         public void FzGridKeepsThePageSizeChosenWhileItsLayoutIsSaved()
         {
-            MesServer.Start();
-            PublicClass.getDataEntity();
-            using (var frm = new frmCut("管理员", "admin"))
+            using (var frm = SearchBills())
             {
-                frm.Show();
                 var grid = Ui.Get<fzGrid>(frm, "gridBill");
-                Ui.Get<Sunny.UI.UISwitch>(frm, "uiReview").Active = true;
-                Ui.Get<Button>(frm, "btnSearch").PerformClick();
                 // a saved layout with no columns, as ClearColumns(true) writes
                 System.IO.Directory.CreateDirectory("grid");
                 System.IO.File.WriteAllText(grid.ConfigFilePath, "{ \"PageSize\": 10, \"ShowPagination\": true }");
