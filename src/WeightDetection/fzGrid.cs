@@ -929,6 +929,10 @@ namespace WeightDetection
                     if (config.Columns != null && config.Columns.Count > 0)
                     {
                         System.Diagnostics.Debug.WriteLine("开始恢复列配置...");
+                        var autoGenerate = this.uiDataGridView1.AutoGenerateColumns;
+                        // Generation stays off while the saved columns replace the old ones, so the
+                        // grid, still bound to the last table, adds none of its own beside them.
+                        this.uiDataGridView1.AutoGenerateColumns = false;
                         // Passing false keeps the file from being overwritten with an empty layout
                         // while it is being read.
                         ClearColumns(false);
@@ -951,6 +955,7 @@ namespace WeightDetection
                             };
                             this.uiDataGridView1.Columns.Add(column);
                         }
+                        this.uiDataGridView1.AutoGenerateColumns = autoGenerate;
                         System.Diagnostics.Debug.WriteLine($"列配置恢复完成，当前列数: {this.uiDataGridView1.Columns.Count}");
                     }
                     else

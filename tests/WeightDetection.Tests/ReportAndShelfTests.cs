@@ -228,16 +228,24 @@ namespace WeightDetection.Tests
         }
 
         [Fact]
-        public void FzGridKeepsThePageSizeChosenWhileItsLayoutIsSaved()
+        public void FzGridKeepsThePageSizeAndColumnsWhileItsLayoutIsSaved()
         {
             using (var frm = SearchBills())
             {
                 var grid = Ui.Get<fzGrid>(frm, "gridBill");
-                // a saved layout with no columns, as ClearColumns(true) writes
+                var view = Ui.Get<Sunny.UI.UIDataGridView>(grid, "uiDataGridView1");
                 System.IO.Directory.CreateDirectory("grid");
-                System.IO.File.WriteAllText(grid.ConfigFilePath, "{ \"PageSize\": 10, \"ShowPagination\": true }");
                 try
                 {
+                    // a widened column writes the layout with every column; the next search binds under it
+                    view.Columns[0].Width += 50;
+                    var shown = (view.Columns.Count, view.Columns[0].Width);
+                    Ui.Messages.Clear();
+                    Ui.Get<Button>(frm, "btnSearch").PerformClick();
+                    Assert.Empty(Ui.Messages);
+                    Assert.Equal(shown, (view.Columns.Count, view.Columns[0].Width));
+                    // a saved layout with no columns, as ClearColumns(true) writes
+                    System.IO.File.WriteAllText(grid.ConfigFilePath, "{ \"PageSize\": 10, \"ShowPagination\": true }");
                     Ui.Get<ComboBox>(grid, "cmbPageSize").SelectedIndex = 0;
                     Assert.Equal(5, grid.PageSize);
                 }
