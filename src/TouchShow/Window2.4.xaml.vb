@@ -1,8 +1,0 @@
-Imports TouchShow.Utility
-
-Namespace TouchShow
-Partial Public Class Window2
-    Inherits Microsoft.Surface.Presentation.Controls.SurfaceWindow
-
-End Class
-End Namespace
