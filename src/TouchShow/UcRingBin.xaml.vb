@@ -124,7 +124,7 @@ Public Class UcRingBin
             imgA.Tag = inkc.ID
             can1.Children.Add(imgA)
 
-            AnimalObjPath(imgA, can1, PathAni, False, 0.5, New Windows.Point(0.5, 0.5), False, False)
+            AnimateObjPath(imgA, can1, PathAni, False, 0.5, New Windows.Point(0.5, 0.5), False, False)
             Dim timDisp As New System.Windows.Threading.DispatcherTimer
             timDisp.Interval = TimeSpan.FromSeconds(0.51)
             With timDisp

@@ -14,7 +14,7 @@ Public Module Utility
     ''' Animates a Double property of obj, named as in XAML ("Opacity", "(Canvas.Left)"), from
     ''' fromV to toV in the given seconds.
     ''' </summary>
-    Public Sub AnimalObjDB(ByVal obj As UIElement, ByVal prop As String, ByVal fromV As Double, ByVal toV As Double, ByVal seconds As Double, ByVal autoReverse As Boolean, ByVal repeat As Boolean)
+    Public Sub AnimateObjDB(ByVal obj As UIElement, ByVal prop As String, ByVal fromV As Double, ByVal toV As Double, ByVal seconds As Double, ByVal autoReverse As Boolean, ByVal repeat As Boolean)
         Dim parts As String() = prop.Trim("("c, ")"c).Split("."c)
         Dim owner As Type = obj.GetType
         If parts.Length = 2 Then owner = GetType(Canvas).Assembly.GetType("System.Windows.Controls." & parts(0))
@@ -29,7 +29,7 @@ Public Module Utility
     ''' Moves obj (a child of can) along the geometry of path in the given seconds, turning it with
     ''' the path when rotate is set.
     ''' </summary>
-    Public Sub AnimalObjPath(ByVal obj As FrameworkElement, ByVal can As Canvas, ByVal path As Path, ByVal rotate As Boolean, ByVal seconds As Double, ByVal origin As Point, ByVal autoReverse As Boolean, ByVal repeat As Boolean)
+    Public Sub AnimateObjPath(ByVal obj As FrameworkElement, ByVal can As Canvas, ByVal path As Path, ByVal rotate As Boolean, ByVal seconds As Double, ByVal origin As Point, ByVal autoReverse As Boolean, ByVal repeat As Boolean)
         Dim geo As PathGeometry = PathGeometry.CreateFromGeometry(path.Data)
         Dim dur As New Duration(TimeSpan.FromSeconds(seconds))
         obj.RenderTransformOrigin = origin

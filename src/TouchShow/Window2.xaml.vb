@@ -435,7 +435,7 @@ Partial Public Class Window2
                     ' Pages sit side by side, each WW wide. With idx 2 and WW 1920, the strip
                     ' slides from -3840 to -5760.
                     Dim tw As Double = -idx * WW
-                    AnimalObjDB(SPB, "(Canvas.Left)", tw, tw - WW, 0.25, False, False)
+                    AnimateObjDB(SPB, "(Canvas.Left)", tw, tw - WW, 0.25, False, False)
                     tbNum.Text = (sv.Tag + 1) & "/" & SPB.Children.Count
                     ' The 0-based child index equal to the current 1-based Tag is the page to the
                     ' right.
@@ -453,7 +453,7 @@ Partial Public Class Window2
                 If sv.Tag > 1 Then
                     Dim idx As Int16 = SPB.Children.IndexOf(sv.Parent)
                     Dim tw As Double = (-idx - 0) * WW
-                    AnimalObjDB(SPB, "(Canvas.Left)", tw, tw + WW, 0.25, False, False)
+                    AnimateObjDB(SPB, "(Canvas.Left)", tw, tw + WW, 0.25, False, False)
                     tbNum.Text = (sv.Tag - 1) & "/" & SPB.Children.Count
                     cuIdx = sv.Tag - 1
                     Dim sl As ScatterView = SPB.Children.Item(sv.Tag - 2)
@@ -467,7 +467,7 @@ Partial Public Class Window2
                     uc.StopPlay()
                 ElseIf sv.Tag = 1 Then
                     '自动跳回到第一张
-                    AnimalObjDB(SPB, "(Canvas.Left)", SPB.GetValue(Canvas.LeftProperty), 0, 0.15, False, False)
+                    AnimateObjDB(SPB, "(Canvas.Left)", SPB.GetValue(Canvas.LeftProperty), 0, 0.15, False, False)
                 End If
             End If
             ' Restores the full page size, undoing any pinch zoom left on the page just shown.
