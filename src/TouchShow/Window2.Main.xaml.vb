@@ -158,18 +158,18 @@ Partial Public Class Window2
     ''' button's Tag.
     ''' </summary>
     Private Sub addbutTouchEvent()
-        AddHandler Me.tbView1.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbView2.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbView3.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbView4.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbView5.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbView6.TouchDown, AddressOf tbView1_TouchDown
+        AddHandler Me.tbView1.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbView2.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbView3.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbView4.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbView5.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbView6.TouchDown, AddressOf MenuButton_TouchDown
 
-        AddHandler Me.tbbackLink.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbEditLink.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbReg.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbLoadImg.TouchDown, AddressOf tbView1_TouchDown
-        AddHandler Me.tbClose.TouchDown, AddressOf tbView1_TouchDown
+        AddHandler Me.tbbackLink.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbEditLink.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbReg.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbLoadImg.TouchDown, AddressOf MenuButton_TouchDown
+        AddHandler Me.tbClose.TouchDown, AddressOf MenuButton_TouchDown
     End Sub
 
     ''' <summary>
@@ -177,7 +177,7 @@ Partial Public Class Window2
     ''' written, including "albunm". An unknown tag does nothing. A sender that is not a TButton, or
     ''' a button with no Tag, throws; the Catch reports it.
     ''' </summary>
-    Private Sub tbView1_TouchDown(sender As Object, e As TouchEventArgs)
+    Private Sub MenuButton_TouchDown(sender As Object, e As TouchEventArgs)
         Try
             Dim stag As String = CType(sender, TButton).Tag.ToString
             If stag = "albunm" Then
