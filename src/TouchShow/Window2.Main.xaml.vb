@@ -9,7 +9,7 @@ Imports System.Windows.Input
 Imports System.Windows.Threading
 Imports System.Windows.Media.Animation
 Imports System.Collections.Generic
-Imports system.windows.media
+Imports System.Windows.Media
 
 Imports PDFLibNet
 Namespace TouchShow
@@ -123,7 +123,7 @@ Partial Public Class Window2
                     Me.HideView(tbbackLink)
             End Select
             spTools.Visibility = Windows.Visibility.Hidden
-            ShoWSpMenu("")
+            ShowSpMenu("")
 
             ' All menu buttons get the same 100 by 41 grid size.
             tbView1.SetGridWH(100, 41)

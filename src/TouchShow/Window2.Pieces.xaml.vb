@@ -101,7 +101,7 @@ Partial Public Class Window2
     End Sub
 
     ''' <summary>Shows the panel named ("spMenu" the views, "spTools" the tools); "" closes both.</summary>
-    Friend Sub ShoWSpMenu(ByVal name As String)
+    Friend Sub ShowSpMenu(ByVal name As String)
         spMenuShow(name = "spMenu")
         spTools.Visibility = If(name = "spTools", Visibility.Visible, Visibility.Hidden)
     End Sub

@@ -301,7 +301,7 @@ Partial Public Class Window2
         HideView(sender)
         SetCDMode()
         spMenuShow(False)
-        ModuFuns.SaveUini("parm", "styleMode", ModuMain.ViewTypeMode.Cd, ModuMain.IniFile)
+        ModuFuns.SaveUini("parm", "styleMode", ModuMain.ViewTypeMode.CD, ModuMain.IniFile)
     End Sub
     Private Sub tbView6_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles tbView6.Click
         spMenuShow(False)
@@ -405,7 +405,7 @@ Partial Public Class Window2
         ' Only the navigator of the current layout is toggled. The book and link layouts are not
         ' listed, so this button does not affect them.
         Select Case StyleMod
-            Case ModuMain.ViewTypeMode.Cd
+            Case ModuMain.ViewTypeMode.CD
                 Svi1.Visibility = vis
             Case ModuMain.ViewTypeMode.Albumn
                 svCenter.Visibility = vis
