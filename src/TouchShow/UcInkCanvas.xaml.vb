@@ -98,7 +98,6 @@ Partial Public Class UcInkCanvas
 
     Public Property ImageFn As String
         Set(value As String)
-            Dim ib As New ImageBrush()
             mImageFn = value
 
             ' Text after the last dot, in lower case: "Clip.MP4" gives "mp4". A name with no dot
@@ -214,11 +213,9 @@ Partial Public Class UcInkCanvas
     End Sub
 
     Private Sub timMede_tick(ByVal sender As Object, ByVal e As EventArgs) Handles timMede.Tick
-        Dim totalSecond As TimeSpan '总时长
         Dim currentSecond As Integer '当前进度秒数
 
         If mede.NaturalDuration.HasTimeSpan = True Then
-            totalSecond = mede.NaturalDuration.TimeSpan
             ' Assigning to an Integer rounds, so the slider moves in whole-second steps: 12.7 s
             ' shows as 13.
             currentSecond = mede.Position.TotalSeconds

@@ -61,7 +61,6 @@ Public Class UcRingBin
     ''' </summary>
     ''' <param name="bolFirstLoad">是否初始加载图片到此控件；否则是添加一个图片到此控件。</param>
     Public Function ReSit(ByVal bolFirstLoad As Boolean) As Windows.Point
-        Dim r As Double = 300 - ElliRing.StrokeThickness / 2
         Dim iCt As Int16
         If bolFirstLoad Then
             iCt = mLstImg.Count

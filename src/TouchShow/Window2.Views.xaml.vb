@@ -366,8 +366,7 @@ Partial Public Class Window2
 #End Region
 
 #Region "小篮子展示"
-    Private Sub RingBin_ItemClicked(img As UcInkCanvas, p As Point) Handles RingBin.ItemClicked
-        Dim ic As UcInkCanvas = img
+    Private Sub RingBin_ItemClicked(ic As UcInkCanvas, p As Point) Handles RingBin.ItemClicked
         '在scatterview里是否已经有这个视频了
         '是有的话，直接挪到最上面
         For Each item As ScatterViewItem In scatterView.Items

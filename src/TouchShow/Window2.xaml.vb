@@ -312,7 +312,6 @@ Partial Public Class Window2
         SPB.Children.Clear()
         Dim ix As Int16 = 1
         For Each ii As ImageInfo In images
-            Dim st As String = ii.Pafn
             Dim ic As UcInkCanvas = New UcInkCanvas
             ic.ID = ii.ID
             ic.EditingMode = SurfaceInkEditingMode.None
