@@ -56,7 +56,7 @@ Partial Public Class UcInkCanvas
         Get
             Select Case MedType
                 Case ModuMain.MediaType.Image
-                    Return (img1.Source.Width)
+                    Return img1.Source.Width
                 Case ModuMain.MediaType.Video
                     Return vW
                 Case Else
@@ -69,7 +69,7 @@ Partial Public Class UcInkCanvas
         Get
             Select Case MedType
                 Case ModuMain.MediaType.Image
-                    Return (img1.Source.Height)
+                    Return img1.Source.Height
                 Case ModuMain.MediaType.Video
                     Return vH
                 Case Else

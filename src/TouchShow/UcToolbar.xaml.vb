@@ -158,7 +158,7 @@ Partial Public Class UcToolbar
         pyTrack.StrokeThickness = i1 + 1
         mainWIN.SetPenInkw(i1 + 1)
 
-        Return (pyTrack.Points(i1))
+        Return pyTrack.Points(i1)
     End Function
 
     Private p0 As Point

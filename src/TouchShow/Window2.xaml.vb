@@ -269,7 +269,7 @@ Partial Public Class Window2
             GC.Collect()
 
         Catch ex As Exception
-            MessageBox.Show(ex.ToString, IIf(True, "打开文件出错", "occur a error when open the file."))
+            MessageBox.Show(ex.ToString, "打开文件出错")
         End Try
 
     End Sub
@@ -451,7 +451,7 @@ Partial Public Class Window2
             ElseIf tp.Position.X - tp0.Position.X > 5 Then '向右边移动
                 If sv.Tag > 1 Then
                     Dim idx As Int16 = SPB.Children.IndexOf(sv.Parent)
-                    Dim tw As Double = (-idx - 0) * WW
+                    Dim tw As Double = -idx * WW
                     AnimateObjDB(SPB, "(Canvas.Left)", tw, tw + WW, 0.25, False, False)
                     tbNum.Text = (sv.Tag - 1) & "/" & SPB.Children.Count
                     cuIdx = sv.Tag - 1
