@@ -122,28 +122,28 @@ Partial Public Class Window2
         Dim fp As DirectoryInfo = New DirectoryInfo(pth)
 
         Try
-            Dim noz As List(Of String) = New List(Of String) '存放带数字的文件名
-            Dim dizi As Dictionary(Of String, FileInfo) = New Dictionary(Of String, FileInfo)
+            Dim imgNames As List(Of String) = New List(Of String) '存放带数字的文件名
+            Dim imgFiles As Dictionary(Of String, FileInfo) = New Dictionary(Of String, FileInfo)
 
             For Each fi As FileInfo In fp.GetFiles
                 Select Case fi.Extension.ToLower
                     Case ".png", ".jpg", ".bmp", ".jpeg", ".gif"
-                        noz.Add(fi.Name)
+                        imgNames.Add(fi.Name)
                         ' Names within one folder are unique, so this Add does not meet a
                         ' duplicate key.
-                        dizi.Add(fi.Name, fi)
+                        imgFiles.Add(fi.Name, fi)
 
                 End Select
 
             Next
 
-            ' Sorting the names fixes the display order; zz then gives 1-based IDs only to the
+            ' Sorting the names fixes the display order; nextID then gives 1-based IDs only to the
             ' items actually added.
-            noz.Sort()
-            Dim zz As Int16 = 1
+            imgNames.Sort()
+            Dim nextID As Int16 = 1
 
-            For Each st As String In noz
-                Dim fi As FileInfo = dizi(st)
+            For Each st As String In imgNames
+                Dim fi As FileInfo = imgFiles(st)
                 Dim fns As String = fi.FullName.ToLower
                 ' A file can vanish between listing and this loop; it is skipped and takes no
                 ' number.
@@ -160,13 +160,13 @@ Partial Public Class Window2
                         ' number.
                         If ModuMain.IsVideoSnapImage(fns) = False Then
 
-                            images.Add(New ImageInfo(fns, zz))
-                            zz += 1
+                            images.Add(New ImageInfo(fns, nextID))
+                            nextID += 1
                         End If
 
                     Case "wmv", "avi", "asf", "mp4", "mpg", "mpeg", "dat" '视频
-                        images.Add(New ImageInfo(fns, zz))
-                        zz += 1
+                        images.Add(New ImageInfo(fns, nextID))
+                        nextID += 1
 
                     Case "mp3", "wma", "mid", "wav" '音频
 
@@ -192,10 +192,10 @@ Partial Public Class Window2
                             jpegenc.Frames.Add(BitmapFrame.Create(rtb))
                             ' All XPS pages share this marker name; the bitmap travels in Bitmap
                             ' instead.
-                            Dim ffp As ImageInfo = New ImageInfo("$xps$.png", zz)
-                            ffp.Bitmap = rtb
-                            images.Add(ffp)
-                            zz += 1
+                            Dim page As ImageInfo = New ImageInfo("$xps$.png", nextID)
+                            page.Bitmap = rtb
+                            images.Add(page)
+                            nextID += 1
                         Next
 
                         doc.Close()
@@ -206,16 +206,16 @@ Partial Public Class Window2
                         For i As Int32 = 0 To picList.Count - 1
                             Dim picFn As String = picList(i)
                             Dim bmpImage = New BitmapImage(New Uri(picFn, UriKind.RelativeOrAbsolute))
-                            Dim ffp As ImageInfo = New ImageInfo(picFn, zz)
+                            Dim page As ImageInfo = New ImageInfo(picFn, nextID)
 
-                            images.Add(ffp)
-                            zz += 1
+                            images.Add(page)
+                            nextID += 1
                         Next
 
 
                     Case "pdf"
 
-                        Dim noz2 As List(Of String) = New List(Of String)
+                        Dim jpgFns As List(Of String) = New List(Of String)
 
                         Try
                             Dim pdf As PDFWrapper = New PDFWrapper
@@ -235,17 +235,17 @@ Partial Public Class Window2
                                     Thread.Sleep(50)
                                 End If
 
-                                noz2.Add(fn0)
+                                jpgFns.Add(fn0)
                             Next
                             pdf.Dispose()
 
                             GC.Collect()
 
-                            For Each jpgFn As String In noz2
-                                Dim ffp As ImageInfo = New ImageInfo(jpgFn, zz)
+                            For Each jpgFn As String In jpgFns
+                                Dim page As ImageInfo = New ImageInfo(jpgFn, nextID)
 
-                                images.Add(ffp)
-                                zz += 1
+                                images.Add(page)
+                                nextID += 1
                             Next
 
                         Catch ex2 As Exception
@@ -262,10 +262,10 @@ Partial Public Class Window2
 
             Next
 
-            noz.Clear()
-            noz = Nothing
-            dizi.Clear()
-            dizi = Nothing
+            imgNames.Clear()
+            imgNames = Nothing
+            imgFiles.Clear()
+            imgFiles = Nothing
             GC.Collect()
 
         Catch ex As Exception
