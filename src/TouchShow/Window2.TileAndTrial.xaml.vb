@@ -45,7 +45,7 @@ Partial Public Class Window2
                         If myIc.MedType = ModuMain.MediaType.Video Then '播放小窗口视频，自启动/自暂停
                             ' Pumps pending messages twice, about 40 ms in all, before the
                             ' thumbnail is hidden and playback starts.
-                            For asI As Int16 = 1 To 2
+                            For i As Int16 = 1 To 2
                                 Threading.Thread.Sleep(20)
                                 System.Windows.Forms.Application.DoEvents()
                             Next

@@ -217,16 +217,16 @@ Partial Public Class Window2
         AddHandler scitem.MouseWheel, AddressOf svi_MouseWheel
         AddHandler scitem.MouseDoubleClick, AddressOf svi_MouseDoubleClick
 
-        Dim i As Point = New Point(WW, HH / 2)
+        Dim pos As Point = New Point(WW, HH / 2)
         Dim tr As GeneralTransform = UccItem.TransformToAncestor(RootLayout)
         ' The piece starts at the carousel item's top-left corner in RootLayout coordinates.
-        i = tr.Transform(New Point(0, 0))
+        pos = tr.Transform(New Point(0, 0))
 
         ' Pictures, videos and Audio reach AddPiece. For Music, ic stays Nothing and nothing is
         ' shown.
         Select Case UccItem.MedType
             Case MediaType.Video, MediaType.Image
-                AddPiece(scitem, i)
+                AddPiece(scitem, pos)
                 ic.butPlay.Visibility = Windows.Visibility.Hidden
 
             Case MediaType.Audio
@@ -234,7 +234,7 @@ Partial Public Class Window2
                 ic.butPlay.Visibility = Windows.Visibility.Visible
                 ic.Play()
                 scitem.Background = Brushes.Transparent
-                AddPiece(scitem, i)
+                AddPiece(scitem, pos)
             Case MediaType.Music
         End Select
     End Sub

@@ -188,8 +188,8 @@ Partial Public Class Window2
                             ' device-independent units.
                             Dim rtb As RenderTargetBitmap = New RenderTargetBitmap(PageWidth, PageHeight, 96, 96, System.Windows.Media.PixelFormats.Pbgra32) 'Pbgra32中的P表示Pre-multiplied每个通道的颜色值需乘以alpha ,不然图片看着感觉色彩有问题---
                             rtb.Render(dpag.Visual)
-                            Dim jpegenc As PngBitmapEncoder = New PngBitmapEncoder '使用PngBitmapEncoder时候color profiles is tagged for image…" 的错误是 - RenderTargetBitmap
-                            jpegenc.Frames.Add(BitmapFrame.Create(rtb))
+                            Dim pngEnc As PngBitmapEncoder = New PngBitmapEncoder '使用PngBitmapEncoder时候color profiles is tagged for image…" 的错误是 - RenderTargetBitmap
+                            pngEnc.Frames.Add(BitmapFrame.Create(rtb))
                             ' All XPS pages share this marker name; the bitmap travels in Bitmap
                             ' instead.
                             Dim page As ImageInfo = New ImageInfo("$xps$.png", nextID)
