@@ -30,7 +30,7 @@ namespace WeightDetection
             public string axis;
             public Action saveAction;
 
-            internal void Save() => this.form.btnSave_Click((object)null, (EventArgs)null);
+            internal void Save() => this.form.btnSave_Click(null, null);
 
             internal void ShowParseError() => this.form.txtRemark.Text = "解析错误=>" + this.fabricBarcode;
         }

@@ -97,14 +97,12 @@ namespace WeightDetection
 
         private void btSettings_Click(object sender, EventArgs e)
         {
-            frmSettings sttings = new frmSettings();
-            sttings.ShowDialog();
+            new frmSettings().ShowDialog();
         }
 
         private void uiSymbolButton4_Click(object sender, EventArgs e)
         {
-            frmPrintTemplate tmp = new frmPrintTemplate();
-            tmp.ShowDialog();
+            new frmPrintTemplate().ShowDialog();
 
         }
 

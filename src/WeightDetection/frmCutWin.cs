@@ -113,7 +113,7 @@ namespace WeightDetection
             InitializeComponent();
             Text += "  操作人：" + userName;
             UserCode = userCode;
-            bool enableItemSave = PublicClass.ReadIni("设置", "是否运行手工保存面料", "否").Equals("是") ? true : false;
+            bool enableItemSave = PublicClass.ReadIni("设置", "是否运行手工保存面料", "否").Equals("是");
             this.txtItemName.Enabled = enableItemSave;
             this.txtCheckId.Enabled = enableItemSave;
             this.txtBatch.Enabled = enableItemSave;
