@@ -670,8 +670,8 @@ namespace WeightDetection
             List<string> boxes = new List<string>();
             foreach (DataGridViewRow row in dgvBoxList.Rows)
             {
-                if (row.Cells[0].Value != null)
-                    boxes.Add(row.Cells[0].Value.ToString());
+                if (row.Cells[COL_BOX_BARCODE].Value != null)
+                    boxes.Add(row.Cells[COL_BOX_BARCODE].Value.ToString());
             }
             string boxList = string.Join(",", boxes);
 
@@ -764,15 +764,15 @@ namespace WeightDetection
             List<string> qtyList = new List<string>();
             foreach (DataGridViewRow row in dgvReturnBoxList.Rows)
             {
-                if (row.Cells[0].Value == null) continue;
-                boxes.Add(row.Cells[0].Value.ToString());
-                string qty = row.Cells[1].Value?.ToString()?.Trim() ?? "";
+                if (row.Cells[COL_RET_BARCODE].Value == null) continue;
+                boxes.Add(row.Cells[COL_RET_BARCODE].Value.ToString());
+                string qty = row.Cells[COL_RET_QTY].Value?.ToString()?.Trim() ?? "";
                 double qv;
                 // Any row with a missing or non-positive quantity aborts the whole submit before
                 // anything is posted.
                 if (string.IsNullOrEmpty(qty) || !double.TryParse(qty, out qv) || qv <= 0)
                 {
-                    ShowWarningTip($"条码 {row.Cells[0].Value} 退回数量无效");
+                    ShowWarningTip($"条码 {row.Cells[COL_RET_BARCODE].Value} 退回数量无效");
                     return;
                 }
                 qtyList.Add(qty);
