@@ -137,7 +137,7 @@ namespace WeightDetection
                 if (selectedBill != null && !string.IsNullOrEmpty(selectedBill.billcode))
                 {
                     // 打开切割窗体，传递工单号和切割代码
-                    OpenFrmMain(selectedBill.billcode, selectedBill.dyeitem2code);
+                    OpenJobForm(selectedBill.billcode, selectedBill.dyeitem2code);
                 }
                 else
                 {
@@ -154,7 +154,7 @@ namespace WeightDetection
         /// 打开frmCutWin窗体
         /// </summary>
         /// <param name="jobId">工单号</param>
-        private void OpenFrmMain(string jobId, string cutCode)
+        private void OpenJobForm(string jobId, string cutCode)
         {
             try
             {
@@ -165,13 +165,13 @@ namespace WeightDetection
                 }
 
                 // 创建并显示切割窗体（frmCheck 为检验窗体），传递工单号
-                Form frmMain = CreateJobForm(this.mUserName, this.mUserCode, jobId, cutCode);
+                Form jobForm = CreateJobForm(this.mUserName, this.mUserCode, jobId, cutCode);
 
                 // 显示窗体
-                frmMain.ShowDialog();
-                frmMain.BringToFront();
-                frmMain.Focus();
-                frmMain.Dispose();
+                jobForm.ShowDialog();
+                jobForm.BringToFront();
+                jobForm.Focus();
+                jobForm.Dispose();
             }
             catch (Exception ex)
             {
@@ -218,9 +218,9 @@ namespace WeightDetection
                 bDate.Text = firstDayOfMonth.ToString("yyyy-MM-dd");
 
                 // 设置结束时间为今天
-                DateTime lastDayOfMonth = DateTime.Today;
-                eDate.Value = lastDayOfMonth;
-                eDate.Text = lastDayOfMonth.ToString("yyyy-MM-dd");
+                DateTime today = DateTime.Today;
+                eDate.Value = today;
+                eDate.Text = today.ToString("yyyy-MM-dd");
             }
             catch (Exception ex)
             {
@@ -333,7 +333,7 @@ namespace WeightDetection
         private void BtnStartCut_Click(object sender, EventArgs e)
         {
             string billCode = "";
-            string workerCode = "";
+            string cutCode = "";
 
             // 检查当前选中的选项卡
             if (uiTabControl1.SelectedTab == tabPage1) // 工单列表选项卡
@@ -342,7 +342,7 @@ namespace WeightDetection
                 if (gridBill.GetSelectedRowDataFromTable() is BillData selectedBill)
                 {
                     billCode = selectedBill.billcode ?? "";
-                    workerCode = selectedBill.dyeitem2code ?? "";
+                    cutCode = selectedBill.dyeitem2code ?? "";
                 }
                 else
                 {
@@ -354,7 +354,7 @@ namespace WeightDetection
             // 获取到工单号后打开切割窗体
             if (!string.IsNullOrEmpty(billCode))
             {
-                OpenFrmMain(billCode, workerCode);
+                OpenJobForm(billCode, cutCode);
             }
             else
             {

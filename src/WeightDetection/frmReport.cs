@@ -131,28 +131,28 @@ namespace WeightDetection
                 Dictionary<string, object> rowData = fDataGridView1.GetRowData(e.RowIndex);
                 
                 // 4. 从字典中获取指定字段的值（可根据实际需求修改字段名）
-                string fieldValue = rowData["billcode"].ToString();
-                var fieldValue1 = rowData["dyeitem2code"].ToString();
-                var fieldValue2 = rowData["id"].ToString();
+                string billCode = rowData["billcode"].ToString();
+                var cutCode = rowData["dyeitem2code"].ToString();
+                var rowId = rowData["id"].ToString();
 
                 // The id prefix alone picks the dialog: an id starting with "cut" opens frmCutWin,
                 // one starting with "check" opens frmMain, and any other id does nothing.
-                if (fieldValue2.StartsWith("cut"))
+                if (rowId.StartsWith("cut"))
                 {
                     // 打开切割对话框
-                    frmCutWin frmprint = new frmCutWin(PublicClass.CurrentUserName, PublicClass.CurrentUsercode);
-                    frmprint.SetJobId(fieldValue, fieldValue1);
+                    frmCutWin frm = new frmCutWin(PublicClass.CurrentUserName, PublicClass.CurrentUsercode);
+                    frm.SetJobId(billCode, cutCode);
                     // ShowDialog blocks until the operator closes the dialog, so RefreshData
                     // reloads the rows only after the job work is finished.
-                    frmprint.ShowDialog();
+                    frm.ShowDialog();
 
                     fDataGridView1.RefreshData();
                 }
-                else if (fieldValue2.StartsWith("check"))
+                else if (rowId.StartsWith("check"))
                 {
                     // 打开检验对话框
                     frmMain frm = new frmMain(PublicClass.CurrentUserName, PublicClass.CurrentUsercode);
-                    frm.SetJobId(fieldValue, fieldValue1);
+                    frm.SetJobId(billCode, cutCode);
                     frm.ShowDialog();
 
                     fDataGridView1.RefreshData();
