@@ -93,7 +93,6 @@ namespace WeightDetection
         public static string getChenData(string s)
         {
             string direct = PublicClass.dataEntity.CHENInputMode ?? "";
-            string data = "0.00";
             double biliA = PublicClass.dataEntity.biliA;
             double biliB = PublicClass.dataEntity.biliB;
 

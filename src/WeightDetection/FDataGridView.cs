@@ -876,8 +876,6 @@ namespace WeightDetection
                 Dictionary<string, string> queryValues = GetAllQueryValues();
 
                 // 构建条件字符串
-                List<string> conditions = new List<string>();
-
                 string con = "";
 
                 foreach (var item in queryValues)

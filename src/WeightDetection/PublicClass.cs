@@ -689,7 +689,6 @@ namespace WeightDetection
                 }
 
                 string filePath = Path.Combine(logFolder, documentName + "@" + DateTime.Today.ToString("yyyy-MM-dd") + ".txt");
-                bool isExist = File.Exists(filePath);
                 StreamWriter sw = new StreamWriter(filePath, true, Encoding.Unicode);
                 sw.WriteLine(DateTime.Now.ToString("HH:mm:ss") + "\t" + msg);
                 sw.Close();
