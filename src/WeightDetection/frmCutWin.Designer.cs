@@ -464,7 +464,7 @@ namespace WeightDetection
             Text = "切割程序";
             WindowState = FormWindowState.Maximized;
             FormClosing += frmCutWin_FormClosing;
-            Load += Form1_Load;
+            Load += frmCutWin_Load;
             tableLayoutPanel1.ResumeLayout(false);
             uiPanel1.ResumeLayout(false);
             panelPLC.ResumeLayout(false);

@@ -538,7 +538,7 @@ namespace WeightDetection
         }
 
 
-        private void Form1_Load(object sender, EventArgs e)
+        private void frmCutWin_Load(object sender, EventArgs e)
         {
             _ = Task.Run(async () => {
                 await Task.Delay(1000);
