@@ -32,7 +32,7 @@ namespace WeightDetection
         {
             InitializeComponent();
             WindowState = FormWindowState.Maximized;
-            // 1. 加载本地配置（ini）- 避免硬编码
+            // 加载本地配置（ini）- 避免硬编码
             PublicClass.getDataEntity();
 
             // 设置dataGridView1的属性
@@ -127,10 +127,10 @@ namespace WeightDetection
             // value throws on ToString; both land in the catch below as a message box.
             try
             {
-                // 3. 获取双击行的数据
+                // 获取双击行的数据
                 Dictionary<string, object> rowData = fDataGridView1.GetRowData(e.RowIndex);
                 
-                // 4. 从字典中获取指定字段的值（可根据实际需求修改字段名）
+                // 从字典中获取指定字段的值（可根据实际需求修改字段名）
                 string billCode = rowData["billcode"].ToString();
                 var cutCode = rowData["dyeitem2code"].ToString();
                 var rowId = rowData["id"].ToString();
