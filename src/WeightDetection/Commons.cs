@@ -92,7 +92,7 @@ namespace WeightDetection
         //电子称信息获取
         public static string getChenData(string s)
         {
-            string direct = PublicClass.dataEntity.CHENInputMode ?? "";
+            string scaleModel = PublicClass.dataEntity.CHENInputMode ?? "";
             double biliA = PublicClass.dataEntity.biliA;
             double biliB = PublicClass.dataEntity.biliB;
 
@@ -100,7 +100,7 @@ namespace WeightDetection
             if (s == "") return "";
             try
             {
-                if ("上海耀华3190-A12".Equals(direct))
+                if ("上海耀华3190-A12".Equals(scaleModel))
                 {
                     if (s.StartsWith("wn"))
                     {
@@ -113,18 +113,18 @@ namespace WeightDetection
                         return "";
                     }
                 }
-                else if ("上海友生3100-B3".Equals(direct))
+                else if ("上海友生3100-B3".Equals(scaleModel))
                 {
                     s = Reverse(s);
                     data1 = Convert.ToDouble(s.Replace("wn", "").Replace("kg", ""));
                 }
-                else if ("上海耀华3190-A2".Equals(direct))
+                else if ("上海耀华3190-A2".Equals(scaleModel))
                 {
                     s = Reverse(s);
                     s = s.Substring(0, s.IndexOf("="));
                     data1 = Convert.ToDouble(s.Replace("wn", "").Replace("kg", ""));
                 }
-                else if ("上海英展XK3150".Equals(direct))
+                else if ("上海英展XK3150".Equals(scaleModel))
                 {
                     if (s.StartsWith("ST"))
                     {
@@ -136,7 +136,7 @@ namespace WeightDetection
                         return "";
                     }
                 }
-                else if ("上海友声3100-B2".Equals(direct))
+                else if ("上海友声3100-B2".Equals(scaleModel))
                 {
                     byte[] dt = strToHexByte(s);
                     if (dt.Length > 5)
