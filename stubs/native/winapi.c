@@ -3,12 +3,16 @@
  * WeightDetection.exe; its App.config maps "kernel32.dll" and "user32.dll" to libwinapi.so for Mono.
  * GetPrivateProfileString / WritePrivateProfileString read and write a plain INI file (Mono hands
  * the strings over as UTF-8, so the file is UTF-8; a BOM is skipped). FlashWindowEx has no window
- * manager counterpart here and does nothing. */
+ * manager counterpart here and does nothing. The profile calls are serialized, as in Windows, since
+ * the program reads and writes axis.ini from several threads at once. */
 #include <ctype.h>
+#include <pthread.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
+
+static pthread_mutex_t profile_lock = PTHREAD_MUTEX_INITIALIZER;
 
 static char *read_file(const char *path, long *len)
 {
@@ -99,7 +103,9 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
     char *value = NULL;
     const char *src = def ? def : "";
     if (!ret || size <= 0) return 0;
+    pthread_mutex_lock(&profile_lock);
     char *buf = read_file(path, &len);
+    pthread_mutex_unlock(&profile_lock);
     if (buf && section && key) {
         locate(buf, len, section, key, &s, &e, &found, &section_found, &value);
         if (found) src = value;
@@ -118,18 +124,20 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
     long len, s, e;
     int found, section_found;
     if (!section) return 0;
+    if (!key) return 1; /* deleting a whole section is not needed here */
+    pthread_mutex_lock(&profile_lock);
     char *buf = read_file(path, &len);
     if (!buf) { buf = calloc(1, 1); len = 0; }
-    if (!key) { free(buf); return 1; } /* deleting a whole section is not needed here */
     locate(buf, len, section, key, &s, &e, &found, &section_found, NULL);
     FILE *f = fopen(path, "wb");
-    if (!f) { free(buf); return 0; }
+    if (!f) { pthread_mutex_unlock(&profile_lock); free(buf); return 0; }
     fwrite(buf, 1, s, f);
     if (s > 0 && buf[s - 1] != '\n' && (val || !found)) fputs("\n", f);
     if (!section_found && val) fprintf(f, "[%s]\n", section);
     if (val) fprintf(f, "%s=%s\n", key, val);
     fwrite(buf + e, 1, len - e, f);
     fclose(f);
+    pthread_mutex_unlock(&profile_lock);
     free(buf);
     return 1;
 }
